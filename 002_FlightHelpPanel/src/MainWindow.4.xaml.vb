@@ -1,0 +1,3 @@
+Partial Public Class MainWindow
+    Inherits System.Windows.Window
+End Class

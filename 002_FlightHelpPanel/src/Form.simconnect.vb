@@ -430,7 +430,7 @@ Public Class SimConnect
         Регистрация_Нажатия_клавиш_в_симе()
     End Sub
     Public Sub Удаление_прежнего_сочетания_клавиш(ByVal Сочетание_клавиш As String)
-        Dim ВходноеИмя As String = F1.Привидение_сочетания_клавиш_к_понятному_симу(Сочетание_клавиш)
+        Dim ВходноеИмя As String = MainWindowInstance.Привидение_сочетания_клавиш_к_понятному_симу(Сочетание_клавиш)
 
         fsx_simconnect.RemoveInputEvent(SimConnect.Input_id.INPUT0, ВходноеИмя)
         ' State 0 switches the whole input group off, not only this key.
@@ -441,7 +441,7 @@ Public Class SimConnect
     End Sub
     Public Sub Регистрация_Нажатия_клавиш_в_симе()
 
-        Dim ХочуВызватьЭтуФунциюПриНажатииКлавиш As String = F1.Привидение_сочетания_клавиш_к_понятному_симу(F1.Сохраненное_в_FHP_сочетание_клавиш)
+        Dim ХочуВызватьЭтуФунциюПриНажатииКлавиш As String = MainWindowInstance.Привидение_сочетания_клавиш_к_понятному_симу(MainWindowInstance.Сохраненное_в_FHP_сочетание_клавиш)
         ' With an empty sim event name, EVENT_PRESS_HOTKEYS becomes a private client event that no
         ' sim function acts on.
         fsx_simconnect.MapClientEventToSimEvent(SimConnect.Event_id.EVENT_PRESS_HOTKEYS, "")
@@ -469,78 +469,78 @@ Public Class SimConnect
 
                     s1 = CType(data.dwData(0), Struct_dataaircraft)
                     If (s1.Parking_brake = 1) Then
-                        F1.ТранспPKGBRK.Opacity = 1
+                        MainWindowInstance.ТранспPKGBRK.Opacity = 1
                     Else
-                        F1.ТранспPKGBRK.Opacity = 0.07
+                        MainWindowInstance.ТранспPKGBRK.Opacity = 0.07
                     End If
                     If (s1.Gear_position = 1) And s1.Gear_retractable Then
-                        F1.ТранспGEAR.Opacity = 1
+                        MainWindowInstance.ТранспGEAR.Opacity = 1
                     Else
-                        F1.ТранспGEAR.Opacity = 0.05
+                        MainWindowInstance.ТранспGEAR.Opacity = 0.05
                     End If
                     If (s1.Light_Landing = 1) Then
-                        F1.ТранспLIGHT.Opacity = 1
+                        MainWindowInstance.ТранспLIGHT.Opacity = 1
                     Else
-                        F1.ТранспLIGHT.Opacity = 0.05
+                        MainWindowInstance.ТранспLIGHT.Opacity = 0.05
                     End If
                     If (s1.Spoiler > 0) Then
-                        F1.ТранспSPDBRK.Opacity = 1
+                        MainWindowInstance.ТранспSPDBRK.Opacity = 1
                     Else
-                        F1.ТранспSPDBRK.Opacity = 0.07
+                        MainWindowInstance.ТранспSPDBRK.Opacity = 0.07
                     End If
                     If s1.Category = "Airplane" Then
-                        F1.lblThrottle.Text = CInt(s1.Throttle1) & "%"
-                        F1.ThrottleSlider.Value = CInt(s1.Throttle1)
+                        MainWindowInstance.lblThrottle.Text = CInt(s1.Throttle1) & "%"
+                        MainWindowInstance.ThrottleSlider.Value = CInt(s1.Throttle1)
 
-                        F1.ThrottleSliderGraph.Value = CInt(s1.Throttle1)
+                        MainWindowInstance.ThrottleSliderGraph.Value = CInt(s1.Throttle1)
 
                         ' Types 0, 3 and 5 follow propeller RPM percent, and type 1 follows N1.
                         ' Other types leave SelectionEnd as it was. The bar ends 4 below the
                         ' reading.
                         Select Case s1.EngType
                             Case 0, 3, 5
-                                F1.ThrottleSliderGraph.SelectionEnd = s1.Prop - 4
+                                MainWindowInstance.ThrottleSliderGraph.SelectionEnd = s1.Prop - 4
                             Case 1
-                                F1.ThrottleSliderGraph.SelectionEnd = s1.N1 - 4
+                                MainWindowInstance.ThrottleSliderGraph.SelectionEnd = s1.N1 - 4
                         End Select
                         ' Negative throttle is the reverse range. The button follows the lever in
                         ' both directions.
-                        If s1.Throttle1 >= 0 And F1.Реверс_включен Then
-                            F1.Эффект_отключения_кнопки_реверса()
+                        If s1.Throttle1 >= 0 And MainWindowInstance.Реверс_включен Then
+                            MainWindowInstance.Эффект_отключения_кнопки_реверса()
                         End If
-                        If s1.Throttle1 < 0 And Not F1.Реверс_включен Then
-                            F1.Эффект_включения_кнопки_реверса()
+                        If s1.Throttle1 < 0 And Not MainWindowInstance.Реверс_включен Then
+                            MainWindowInstance.Эффект_включения_кнопки_реверса()
                         End If
 
                         ' Below 0 or above 90 the graph switches to the red template.
                         If s1.Throttle1 < 0 Or s1.Throttle1 > 90 Then
-                            F1.ThrottleSliderGraph.Template = F1.FindResource("SliderThrottleReversTemplate")
-                            F1.lblThrottleSliderGraph.Foreground = New SolidColorBrush(Colors.Red)
-                            F1.lblThrottleSliderGraph.BorderBrush = New SolidColorBrush(Colors.Red)
+                            MainWindowInstance.ThrottleSliderGraph.Template = MainWindowInstance.FindResource("SliderThrottleReversTemplate")
+                            MainWindowInstance.lblThrottleSliderGraph.Foreground = New SolidColorBrush(Colors.Red)
+                            MainWindowInstance.lblThrottleSliderGraph.BorderBrush = New SolidColorBrush(Colors.Red)
                         Else
-                            F1.ThrottleSliderGraph.Template = F1.FindResource("SliderThrottleTemplate")
-                            F1.lblThrottleSliderGraph.Foreground = New SolidColorBrush(Colors.White)
-                            F1.lblThrottleSliderGraph.BorderBrush = New SolidColorBrush(Colors.White)
+                            MainWindowInstance.ThrottleSliderGraph.Template = MainWindowInstance.FindResource("SliderThrottleTemplate")
+                            MainWindowInstance.lblThrottleSliderGraph.Foreground = New SolidColorBrush(Colors.White)
+                            MainWindowInstance.lblThrottleSliderGraph.BorderBrush = New SolidColorBrush(Colors.White)
                         End If
                     End If
                     ' For helicopters the collective takes the place of the throttle.
                     If s1.Category = "Helicopter" Then
-                        F1.lblThrottle.Text = CInt(s1.Collective_position) & "%"
-                        F1.ThrottleSliderGraph.Value = CInt(s1.Collective_position)
-                        F1.ThrottleSliderGraph.SelectionEnd = s1.Collective_position - 4
+                        MainWindowInstance.lblThrottle.Text = CInt(s1.Collective_position) & "%"
+                        MainWindowInstance.ThrottleSliderGraph.Value = CInt(s1.Collective_position)
+                        MainWindowInstance.ThrottleSliderGraph.SelectionEnd = s1.Collective_position - 4
 
                     End If
                     If s1.Category = "Airplane" Then
 
-                        F1.lblTrim.Text = CInt(s1.Trim_Indicator)
-                        F1.TrimSlider.Value = 100 - s1.Trim_Indicator
+                        MainWindowInstance.lblTrim.Text = CInt(s1.Trim_Indicator)
+                        MainWindowInstance.TrimSlider.Value = 100 - s1.Trim_Indicator
                         ' The wheel moves 3.5 px per indicator unit: 20 gives 70 px.
-                        F1.Колесо_триммера.RenderTransform = New TranslateTransform(0, s1.Trim_Indicator * 3.5)
+                        MainWindowInstance.Колесо_триммера.RenderTransform = New TranslateTransform(0, s1.Trim_Indicator * 3.5)
                     End If
                     If s1.Category = "Helicopter" Then
-                        F1.lblTrim.Text = CInt(s1.Rotor_Trim_Indicator)
-                        F1.TrimSlider.Value = 100 - s1.Rotor_Trim_Indicator
-                        F1.Колесо_триммера.RenderTransform = New TranslateTransform(0, s1.Rotor_Trim_Indicator * 3.5)
+                        MainWindowInstance.lblTrim.Text = CInt(s1.Rotor_Trim_Indicator)
+                        MainWindowInstance.TrimSlider.Value = 100 - s1.Rotor_Trim_Indicator
+                        MainWindowInstance.Колесо_триммера.RenderTransform = New TranslateTransform(0, s1.Rotor_Trim_Indicator * 3.5)
                     End If
                     '==================================================================================================
                     If StartAircraft <> s1.Title Then
@@ -558,45 +558,45 @@ Public Class SimConnect
                             ' The band spans 15 either side of the inverted indicator, less 4 at
                             ' the start and 6 at the end. For an indicator of 0 it runs from 81 to
                             ' 109.
-                            F1.TrimSlider.SelectionStart = 100 - s1.Rotor_Trim_Indicator - 15 - 4
-                            F1.TrimSlider.SelectionEnd = 100 - s1.Rotor_Trim_Indicator + 15 - 6
+                            MainWindowInstance.TrimSlider.SelectionStart = 100 - s1.Rotor_Trim_Indicator - 15 - 4
+                            MainWindowInstance.TrimSlider.SelectionEnd = 100 - s1.Rotor_Trim_Indicator + 15 - 6
                         End If
                         Try
                             If s1.FlapsNumPosition > 0 Then
                                 ' One tick per handle position: 4 positions give a tick every 25.
-                                F1.FlapsSlider.TickFrequency = 100 / s1.FlapsNumPosition
+                                MainWindowInstance.FlapsSlider.TickFrequency = 100 / s1.FlapsNumPosition
                             End If
                         Catch ex As Exception
                         End Try
                         ' The same types 0, 3 and 5 that read Prop in the graph get the reverse
                         ' button disabled.
                         If s1.EngType = 0 Or s1.EngType = 3 Or s1.EngType = 5 Then
-                            F1.Кнопка_Реверс.IsEnabled = False
+                            MainWindowInstance.Кнопка_Реверс.IsEnabled = False
                         Else
-                            F1.Кнопка_Реверс.IsEnabled = True
+                            MainWindowInstance.Кнопка_Реверс.IsEnabled = True
                         End If
                         StartAircraft = s1.Title
                     End If
                     '=================ВЕРТИКАЛЬНАЯ СКОРОСТЬ=========================================================
-                    F1.lblVS.Text = Math.Round(s1.Vertical_speed)
+                    MainWindowInstance.lblVS.Text = Math.Round(s1.Vertical_speed)
                     ' Level flight puts the slider at 40, with one unit per 100 ft/min: −1500
                     ' gives 25 and +2000 gives 60. Расчет_нужной_вертикальной_скорости draws its
                     ' band on the same scale.
-                    F1.VSSlider.Value = 40 + s1.Vertical_speed / 100
+                    MainWindowInstance.VSSlider.Value = 40 + s1.Vertical_speed / 100
                     '===============================================================================================
-                    F1.lblFlaps.Text = CInt(s1.FlapsPosition) & "%"
+                    MainWindowInstance.lblFlaps.Text = CInt(s1.FlapsPosition) & "%"
                     ' The slider is inverted: a 30% handle gives 69. The selection shows actual
                     ' flap travel down from 96, so 30% gives 66 to 96.
-                    F1.FlapsSlider.Value = 100 - s1.FlapsHandle - 1
-                    F1.FlapsSlider.SelectionEnd = 96
-                    F1.FlapsSlider.SelectionStart = 96 - s1.FlapsPosition
+                    MainWindowInstance.FlapsSlider.Value = 100 - s1.FlapsHandle - 1
+                    MainWindowInstance.FlapsSlider.SelectionEnd = 96
+                    MainWindowInstance.FlapsSlider.SelectionStart = 96 - s1.FlapsPosition
                     ' A change in the sim's waypoint count is only flagged here; ticks 8 and 9
                     ' save and reload the plan. A count of 0 means no plan, so the profile screen
                     ' is hidden at once.
                     If s1.Number_of_waypoints <> Количество_точек_плана_предыдущее Then
                         If s1.Number_of_waypoints = 0 Then
-                            F1.ЭкранVT.Visibility = Visibility.Collapsed
-                            F1.ЭкранAPTINFO.Visibility = Visibility.Visible
+                            MainWindowInstance.ЭкранVT.Visibility = Visibility.Collapsed
+                            MainWindowInstance.ЭкранAPTINFO.Visibility = Visibility.Visible
                             Waypoint_count = 0
                         Else
                             Изменилось_количество_точек = True
@@ -609,11 +609,11 @@ Public Class SimConnect
                     Количество_точек_плана_предыдущее = s1.Number_of_waypoints
                     Время_полета()
                     If s1.Simrate <> 1 Then
-                        F1.TextBlockSimrate.Visibility = Visibility.Visible
+                        MainWindowInstance.TextBlockSimrate.Visibility = Visibility.Visible
                     Else
-                        F1.TextBlockSimrate.Visibility = Visibility.Hidden
+                        MainWindowInstance.TextBlockSimrate.Visibility = Visibility.Hidden
                     End If
-                    F1.TextBlockSimrate.Text = "x" & s1.Simrate
+                    MainWindowInstance.TextBlockSimrate.Text = "x" & s1.Simrate
                     Связь_с_симом_есть = True
                 Case DataRequests.Request_aircraftposition_state
                     s2 = CType(data.dwData(0), Struct_positionaircraft)
@@ -628,8 +628,8 @@ Public Class SimConnect
                         ' gets its elevator trim set to neutral.
                         fsx_simconnect.SetDataOnSimObject(Data_define_id.DEFINITION_DATAAIRCRAFT, 0, 0, s1)
                     End If
-                    F1.TrimSlider.SelectionStart = 100 - s1.Trim_Indicator - 15 - 4
-                    F1.TrimSlider.SelectionEnd = 100 - s1.Trim_Indicator + 15 - 6
+                    MainWindowInstance.TrimSlider.SelectionStart = 100 - s1.Trim_Indicator - 15 - 4
+                    MainWindowInstance.TrimSlider.SelectionEnd = 100 - s1.Trim_Indicator + 15 - 6
             End Select
         Catch ex As Exception
         End Try
@@ -647,7 +647,7 @@ Public Class SimConnect
         Dim Значение_переменной_2 As String
         Dim Значение_переменной_3 As String
 
-        If File.Exists(F1.файл_ARPT_DATA) Then
+        If File.Exists(MainWindowInstance.файл_ARPT_DATA) Then
 
             NearestApt_Count = 0
             Array.Clear(NearestApt, 0, 3000)
@@ -655,14 +655,14 @@ Public Class SimConnect
             '200 nm - это примерно 0.1 радиан в широте и 0.2 в долготе
             Dim Радиус = 0.1
 
-            Dim sr As New StreamReader(F1.файл_ARPT_DATA)
+            Dim sr As New StreamReader(MainWindowInstance.файл_ARPT_DATA)
             Do While sr.Peek <> -1
                 Dim ReadLineS As String = sr.ReadLine()
                 If ReadLineS.StartsWith("AP;") Then
                     Dim tempval As String() = ReadLineS.Split(";")
                     Dim Переменная_1 As String = Trim(tempval(1))
-                    Dim Переменная_2 As Double = F2.градусы_в_радианы(Val(Trim(tempval(3))))
-                    Dim Переменная_3 As Double = F2.градусы_в_радианы(Val(Trim(tempval(4))))
+                    Dim Переменная_2 As Double = SimConnectInstance.градусы_в_радианы(Val(Trim(tempval(3))))
+                    Dim Переменная_3 As Double = SimConnectInstance.градусы_в_радианы(Val(Trim(tempval(4))))
 
                     ' The box is ±0.1 rad of latitude (about 5.7°) and ±0.2 rad of longitude
                     ' (about 11.5°).
@@ -703,9 +703,9 @@ Public Class SimConnect
             NearestApt_Count = 10
         End If
 
-        F1.Ячейка_шапки(290, "NEAREST AIRPORTS")
+        MainWindowInstance.Ячейка_шапки(290, "NEAREST AIRPORTS")
         For Местоположение = 0 To NearestApt_Count - 1
-            F1.Ячейка_Ближайшие_аэропорты(NearestApt(Местоположение, 0), "  :      " & Format(Val(NearestApt(Местоположение, 1)), "0.0") & " nm    " & Math.Round(Val(NearestApt(Местоположение, 2))) & "° ")
+            MainWindowInstance.Ячейка_Ближайшие_аэропорты(NearestApt(Местоположение, 0), "  :      " & Format(Val(NearestApt(Местоположение, 1)), "0.0") & " nm    " & Math.Round(Val(NearestApt(Местоположение, 2))) & "° ")
         Next
     End Sub
     ''' <summary>
@@ -715,7 +715,7 @@ Public Class SimConnect
     ''' </summary>
     Private Sub fsx_simconnect_OnRecvSimobjectDataBytype(sender As Microsoft.FlightSimulator.SimConnect.SimConnect, data As SIMCONNECT_RECV_SIMOBJECT_DATA_BYTYPE)
 
-        If F1.ЭкранTCAS.Visibility <> Visibility.Visible Then
+        If MainWindowInstance.ЭкранTCAS.Visibility <> Visibility.Visible Then
             Exit Sub
         End If
 
@@ -762,11 +762,11 @@ Public Class SimConnect
             Catch ex As Exception
             End Try
         End If
-        If ((F1.TCAS_monitor.Children.Count > 0)) Then
-            F1.TCAS_monitor.Children.Clear()
+        If ((MainWindowInstance.TCAS_monitor.Children.Count > 0)) Then
+            MainWindowInstance.TCAS_monitor.Children.Clear()
         End If
-        If ((F1.Подробно_о_трафике.Children.Count > 0)) Then
-            F1.Подробно_о_трафике.Children.Clear()
+        If ((MainWindowInstance.Подробно_о_трафике.Children.Count > 0)) Then
+            MainWindowInstance.Подробно_о_трафике.Children.Clear()
         End If
         Постоянная_разметка_на_мониторе_TCAS()
         Dim Местоположение_в_массиве As Integer
@@ -776,12 +776,12 @@ Public Class SimConnect
             Next
             Подробная_информация_о_трафике(Выбранный_объект_трафика)
             Try
-                F1.Анимация_мигания_красным_TCAS()
+                MainWindowInstance.Анимация_мигания_красным_TCAS()
             Catch ex As Exception
             End Try
         Else
             Значение("NO TRAFFIC")
-            F1.TrafSelect.Text = "SELECT"
+            MainWindowInstance.TrafSelect.Text = "SELECT"
         End If
         Значок_моего_самолета_TCAS()
     End Sub
@@ -790,7 +790,7 @@ Public Class SimConnect
     ''' </summary>
     Public Sub Значок_моего_самолета_TCAS()
         Dim Значок_моего_самолета_TCAS As New Shapes.Path
-        Значок_моего_самолета_TCAS.Data = F1.FindResource("Plane_icon2_Geometry")
+        Значок_моего_самолета_TCAS.Data = MainWindowInstance.FindResource("Plane_icon2_Geometry")
         Значок_моего_самолета_TCAS.Fill = New SolidColorBrush(Color.FromRgb(251, 117, 233))
         Значок_моего_самолета_TCAS.Width = 10
         Значок_моего_самолета_TCAS.Height = 10
@@ -798,7 +798,7 @@ Public Class SimConnect
         Значок_моего_самолета_TCAS.SnapsToDevicePixels = False
         Canvas.SetLeft(Значок_моего_самолета_TCAS, 100)
         Canvas.SetTop(Значок_моего_самолета_TCAS, 90)
-        F1.TCAS_monitor.Children.Add(Значок_моего_самолета_TCAS)
+        MainWindowInstance.TCAS_monitor.Children.Add(Значок_моего_самолета_TCAS)
     End Sub
     ''' <summary>
     ''' Both rings are centred on (105, 95), the centre of the 10 px own icon placed at (100, 90):
@@ -814,7 +814,7 @@ Public Class SimConnect
         Canvas.SetLeft(Ellipse_Original, 60)
         Canvas.SetTop(Ellipse_Original, 50)
         Panel.SetZIndex(Ellipse_Original, -2)
-        F1.TCAS_monitor.Children.Add(Ellipse_Original)
+        MainWindowInstance.TCAS_monitor.Children.Add(Ellipse_Original)
 
         Dim Ellipse_Double_Radius As New Ellipse
         Ellipse_Double_Radius.Stroke = New SolidColorBrush(Color.FromRgb(30, 46, 73))
@@ -824,7 +824,7 @@ Public Class SimConnect
         Canvas.SetLeft(Ellipse_Double_Radius, 15)
         Canvas.SetTop(Ellipse_Double_Radius, 5)
         Panel.SetZIndex(Ellipse_Double_Radius, -2)
-        F1.TCAS_monitor.Children.Add(Ellipse_Double_Radius)
+        MainWindowInstance.TCAS_monitor.Children.Add(Ellipse_Double_Radius)
 
         Индикация_диапазона_TCAS(Радиус_действия_TCAS_nm)
 
@@ -844,7 +844,7 @@ Public Class SimConnect
         Canvas.SetLeft(Дистанция_вверх, 53)
         Canvas.SetTop(Дистанция_вверх, 90)
         Panel.SetZIndex(Дистанция_вверх, -2)
-        F1.TCAS_monitor.Children.Add(Дистанция_вверх)
+        MainWindowInstance.TCAS_monitor.Children.Add(Дистанция_вверх)
 
         Dim Дистанция_вниз As New System.Windows.Controls.TextBlock
         Дистанция_вниз.FontSize = 8
@@ -856,7 +856,7 @@ Public Class SimConnect
         Canvas.SetRight(Дистанция_вниз, 53)
         Canvas.SetTop(Дистанция_вниз, 90)
         Panel.SetZIndex(Дистанция_вниз, -2)
-        F1.TCAS_monitor.Children.Add(Дистанция_вниз)
+        MainWindowInstance.TCAS_monitor.Children.Add(Дистанция_вниз)
 
         Dim Дистанция_налево As New System.Windows.Controls.TextBlock
         Дистанция_налево.FontSize = 8
@@ -868,7 +868,7 @@ Public Class SimConnect
         Canvas.SetLeft(Дистанция_налево, 8)
         Canvas.SetTop(Дистанция_налево, 90)
         Panel.SetZIndex(Дистанция_налево, -2)
-        F1.TCAS_monitor.Children.Add(Дистанция_налево)
+        MainWindowInstance.TCAS_monitor.Children.Add(Дистанция_налево)
 
         Dim Дистанция_направо As New System.Windows.Controls.TextBlock
         Дистанция_направо.FontSize = 8
@@ -880,7 +880,7 @@ Public Class SimConnect
         Canvas.SetRight(Дистанция_направо, 8)
         Canvas.SetTop(Дистанция_направо, 90)
         Panel.SetZIndex(Дистанция_направо, -2)
-        F1.TCAS_monitor.Children.Add(Дистанция_направо)
+        MainWindowInstance.TCAS_monitor.Children.Add(Дистанция_направо)
 
     End Sub
     ''' <summary>
@@ -888,7 +888,7 @@ Public Class SimConnect
     ''' 350. Distance is converted from km to nm.
     ''' </summary>
     Public Sub Подробная_информация_о_трафике(ByVal Индекс As Integer)
-        F1.TrafSelect.Text = "SELECT (" & Индекс + 1 & "/" & Traffic_count & ")"
+        MainWindowInstance.TrafSelect.Text = "SELECT (" & Индекс + 1 & "/" & Traffic_count & ")"
         Заголовок("ID: ")
         Значение(Traffic(Индекс, 4))
         Разделительная_линия()
@@ -915,7 +915,7 @@ Public Class SimConnect
         Заголовок.FontSize = 8
         Заголовок.Foreground = New SolidColorBrush(Color.FromRgb(94, 118, 158))
         Заголовок.Text = Текст
-        F1.Подробно_о_трафике.Children.Add(Заголовок)
+        MainWindowInstance.Подробно_о_трафике.Children.Add(Заголовок)
     End Sub
     Public Sub Значение(ByVal Текст As String)
         Dim Значение As New TextBlock
@@ -923,7 +923,7 @@ Public Class SimConnect
         Значение.Foreground = New SolidColorBrush(Colors.White)
         Значение.Text = Текст
         Значение.TextWrapping = TextWrapping.WrapWithOverflow
-        F1.Подробно_о_трафике.Children.Add(Значение)
+        MainWindowInstance.Подробно_о_трафике.Children.Add(Значение)
     End Sub
     Public Sub Разделительная_линия()
         Dim Разделительная_линия As New Line
@@ -934,7 +934,7 @@ Public Class SimConnect
         Разделительная_линия.Y2 = 0
         Разделительная_линия.Margin = New Thickness(0, 2, 0, 2)
         Разделительная_линия.SnapsToDevicePixels = False
-        F1.Подробно_о_трафике.Children.Add(Разделительная_линия)
+        MainWindowInstance.Подробно_о_трафике.Children.Add(Разделительная_линия)
     End Sub
     ''' <summary>
     ''' Runs every second while the TCAS screen is visible and the load pause is over. Resetting
@@ -992,12 +992,12 @@ Public Class SimConnect
                         Цвет_курсора = New SolidColorBrush(Colors.Yellow)
                     End If
                     Значок_объекта_на_экране = New Shapes.Path
-                    Значок_объекта_на_экране.Data = F1.FindResource("Romb_Geometry")
+                    Значок_объекта_на_экране.Data = MainWindowInstance.FindResource("Romb_Geometry")
                     ZIndex = -2
                 Case 2 To 50
                     Цвет_объекта = New SolidColorBrush(Colors.White)
                     Значок_объекта_на_экране = New Shapes.Path
-                    Значок_объекта_на_экране.Data = F1.FindResource("Romb_Geometry")
+                    Значок_объекта_на_экране.Data = MainWindowInstance.FindResource("Romb_Geometry")
                 Case Else
                     ' Distance is rounded to whole nm before matching: 5.4 nm falls in 0 To 5 and
                     ' 5.6 nm in 6 To 10.
@@ -1023,19 +1023,19 @@ Public Class SimConnect
                                     Case 13 To 100
                                         Цвет_объекта = New SolidColorBrush(Colors.White)
                                         Значок_объекта_на_экране = New Shapes.Path
-                                        Значок_объекта_на_экране.Data = F1.FindResource("Romb_Geometry")
+                                        Значок_объекта_на_экране.Data = MainWindowInstance.FindResource("Romb_Geometry")
                                         Значок_объекта_на_экране.Fill = Цвет_объекта
                                         ZIndex = 1
                                     Case Else
                                         Цвет_объекта = New SolidColorBrush(Colors.White)
                                         Значок_объекта_на_экране = New Shapes.Path
-                                        Значок_объекта_на_экране.Data = F1.FindResource("Romb_Geometry")
+                                        Значок_объекта_на_экране.Data = MainWindowInstance.FindResource("Romb_Geometry")
                                         ZIndex = 1
                                 End Select
                             Else
                                 Цвет_объекта = New SolidColorBrush(Colors.White)
                                 Значок_объекта_на_экране = New Shapes.Path
-                                Значок_объекта_на_экране.Data = F1.FindResource("Romb_Geometry")
+                                Значок_объекта_на_экране.Data = MainWindowInstance.FindResource("Romb_Geometry")
                                 ' When own aircraft is on the ground, nearby traffic is filled
                                 ' only if it is itself airborne.
                                 If Traffic(Индекс, 11) = 0 Then Значок_объекта_на_экране.Fill = Цвет_объекта
@@ -1053,13 +1053,13 @@ Public Class SimConnect
                                 Case 13 To 100
                                     Цвет_объекта = New SolidColorBrush(Colors.White)
                                     Значок_объекта_на_экране = New Shapes.Path
-                                    Значок_объекта_на_экране.Data = F1.FindResource("Romb_Geometry")
+                                    Значок_объекта_на_экране.Data = MainWindowInstance.FindResource("Romb_Geometry")
                                     Значок_объекта_на_экране.Fill = Цвет_объекта
                                     ZIndex = 1
                                 Case Else
                                     Цвет_объекта = New SolidColorBrush(Colors.White)
                                     Значок_объекта_на_экране = New Shapes.Path
-                                    Значок_объекта_на_экране.Data = F1.FindResource("Romb_Geometry")
+                                    Значок_объекта_на_экране.Data = MainWindowInstance.FindResource("Romb_Geometry")
                                     ZIndex = 1
                             End Select
                         Case 11 To 15
@@ -1067,19 +1067,19 @@ Public Class SimConnect
                                 Case 0 To 100
                                     Цвет_объекта = New SolidColorBrush(Colors.White)
                                     Значок_объекта_на_экране = New Shapes.Path
-                                    Значок_объекта_на_экране.Data = F1.FindResource("Romb_Geometry")
+                                    Значок_объекта_на_экране.Data = MainWindowInstance.FindResource("Romb_Geometry")
                                     Значок_объекта_на_экране.Fill = Цвет_объекта
                                     ZIndex = 1
                                 Case Else
                                     Цвет_объекта = New SolidColorBrush(Colors.White)
                                     Значок_объекта_на_экране = New Shapes.Path
-                                    Значок_объекта_на_экране.Data = F1.FindResource("Romb_Geometry")
+                                    Значок_объекта_на_экране.Data = MainWindowInstance.FindResource("Romb_Geometry")
                                     ZIndex = 1
                             End Select
                         Case Is > 15
                             Цвет_объекта = New SolidColorBrush(Colors.White)
                             Значок_объекта_на_экране = New Shapes.Path
-                            Значок_объекта_на_экране.Data = F1.FindResource("Romb_Geometry")
+                            Значок_объекта_на_экране.Data = MainWindowInstance.FindResource("Romb_Geometry")
                             ZIndex = 1
                     End Select
             End Select
@@ -1091,7 +1091,7 @@ Public Class SimConnect
             Canvas.SetLeft(Значок_объекта_на_экране, В_пикселах_по_горизонтали)
             Canvas.SetTop(Значок_объекта_на_экране, В_пикселах_по_вертикали)
             Panel.SetZIndex(Значок_объекта_на_экране, ZIndex)
-            F1.TCAS_monitor.Children.Add(Значок_объекта_на_экране)
+            MainWindowInstance.TCAS_monitor.Children.Add(Значок_объекта_на_экране)
 
             Dim Невидимая_кнопка_на_объекте_трафика As New System.Windows.Controls.Button
             Невидимая_кнопка_на_объекте_трафика.Width = 8
@@ -1101,9 +1101,9 @@ Public Class SimConnect
             Невидимая_кнопка_на_объекте_трафика.Cursor = Cursors.Hand
             Canvas.SetLeft(Невидимая_кнопка_на_объекте_трафика, В_пикселах_по_горизонтали)
             Canvas.SetTop(Невидимая_кнопка_на_объекте_трафика, В_пикселах_по_вертикали)
-            AddHandler Невидимая_кнопка_на_объекте_трафика.Click, AddressOf F1.Обработчик_клик_на_объект_Трафика
+            AddHandler Невидимая_кнопка_на_объекте_трафика.Click, AddressOf MainWindowInstance.Обработчик_клик_на_объект_Трафика
             Panel.SetZIndex(Невидимая_кнопка_на_объекте_трафика, ZIndex)
-            F1.TCAS_monitor.Children.Add(Невидимая_кнопка_на_объекте_трафика)
+            MainWindowInstance.TCAS_monitor.Children.Add(Невидимая_кнопка_на_объекте_трафика)
 
             If Выбранный_объект_трафика = Индекс Then
                 Dim Курсор As New TextBlock
@@ -1113,7 +1113,7 @@ Public Class SimConnect
                 Canvas.SetLeft(Курсор, В_пикселах_по_горизонтали - 5)
                 Canvas.SetTop(Курсор, В_пикселах_по_вертикали - 2)
                 Panel.SetZIndex(Курсор, ZIndex)
-                F1.TCAS_monitor.Children.Add(Курсор)
+                MainWindowInstance.TCAS_monitor.Children.Add(Курсор)
             End If
 
             Dim Line_Heading As New Line
@@ -1129,7 +1129,7 @@ Public Class SimConnect
             Dim Курс_на_объект_трафика As Integer = Traffic(Индекс, 9) - s1.Heading - 90
             Line_Heading.RenderTransform = New RotateTransform(Курс_на_объект_трафика, В_пикселах_по_горизонтали + 4, В_пикселах_по_вертикали + 4)
             Panel.SetZIndex(Line_Heading, ZIndex)
-            F1.TCAS_monitor.Children.Add(Line_Heading)
+            MainWindowInstance.TCAS_monitor.Children.Add(Line_Heading)
 
             ' When the tick points into the right half (cos > 0), the labels move right by up to 3
             ' px. When it points up (sin < 0), the upper label moves up, and when it points down
@@ -1148,7 +1148,7 @@ Public Class SimConnect
             ' spot.
             If Traffic(Индекс, 11) = False And Traffic(Индекс, 10) <> 0 Then
                 Dim Вертикальная_скорость As New Shapes.Path
-                Вертикальная_скорость.Data = F1.FindResource("TopArrow_Geometry")
+                Вертикальная_скорость.Data = MainWindowInstance.FindResource("TopArrow_Geometry")
                 Вертикальная_скорость.Fill = Цвет_объекта
                 Вертикальная_скорость.Width = 4
                 Вертикальная_скорость.Height = 8
@@ -1164,7 +1164,7 @@ Public Class SimConnect
                 Canvas.SetLeft(Вертикальная_скорость, В_пикселах_по_горизонтали + 9 + Перемещение_влево_подписей_при_изменении_угла_курса)
                 Canvas.SetTop(Вертикальная_скорость, В_пикселах_по_вертикали)
                 Panel.SetZIndex(Вертикальная_скорость, ZIndex)
-                F1.TCAS_monitor.Children.Add(Вертикальная_скорость)
+                MainWindowInstance.TCAS_monitor.Children.Add(Вертикальная_скорость)
                 Смещение_по_горизонтали = В_пикселах_по_горизонтали + 14
             Else
                 Смещение_по_горизонтали = В_пикселах_по_горизонтали + 10
@@ -1188,7 +1188,7 @@ Public Class SimConnect
                 End Select
                 Canvas.SetLeft(Перепад_высоты_объекта, В_пикселах_по_горизонтали - 6)
                 Panel.SetZIndex(Перепад_высоты_объекта, ZIndex)
-                F1.TCAS_monitor.Children.Add(Перепад_высоты_объекта)
+                MainWindowInstance.TCAS_monitor.Children.Add(Перепад_высоты_объекта)
             End If
 
             Dim Текст_подписи As New TextBlock
@@ -1217,7 +1217,7 @@ Public Class SimConnect
             Canvas.SetLeft(Текст_подписи, Смещение_по_горизонтали + Перемещение_влево_подписей_при_изменении_угла_курса)
             Canvas.SetTop(Текст_подписи, Смещение_по_вертикали)
             Panel.SetZIndex(Текст_подписи, ZIndex)
-            F1.TCAS_monitor.Children.Add(Текст_подписи)
+            MainWindowInstance.TCAS_monitor.Children.Add(Текст_подписи)
         Catch ex As Exception
         End Try
     End Sub
@@ -1240,10 +1240,10 @@ Public Class SimConnect
             ' Hour hand moves 30° per hour plus 0.5° per minute, minute hand 6° per minute plus
             ' 0.1° per second, second hand 6° per second. At 1:30:00 the hands sit at 45° and
             ' 180°.
-            F1.Часовая_стрелка.RenderTransform = New RotateTransform(Часы * 30 + Минуты * 0.5)
-            F1.Минутная_стрелка.RenderTransform = New RotateTransform(Минуты * 6 + Секунды * 0.1)
+            MainWindowInstance.Часовая_стрелка.RenderTransform = New RotateTransform(Часы * 30 + Минуты * 0.5)
+            MainWindowInstance.Минутная_стрелка.RenderTransform = New RotateTransform(Минуты * 6 + Секунды * 0.1)
             Угол_минутной_стрелки_для_время_TOD = Минуты * 6 + Секунды * 0.1
-            F1.Секундная_стрелка.RenderTransform = New RotateTransform(Секунды * 6)
+            MainWindowInstance.Секундная_стрелка.RenderTransform = New RotateTransform(Секунды * 6)
         Else
             Прошедшее_время_полета_до_остановки = Прошедшее_время_полета
             Начало_отсчета_таймера = 0
@@ -1284,10 +1284,10 @@ Public Class SimConnect
             ' Arrives on release of the saved key combination and switches between normal and
             ' minimized. A maximized window is left as it is.
             Case SimConnect.Event_id.EVENT_PRESS_HOTKEYS
-                If F1.WindowState = System.Windows.WindowState.Normal Then
-                    F1.WindowState = System.Windows.WindowState.Minimized
-                ElseIf F1.WindowState = System.Windows.WindowState.Minimized Then
-                    F1.WindowState = System.Windows.WindowState.Normal
+                If MainWindowInstance.WindowState = System.Windows.WindowState.Normal Then
+                    MainWindowInstance.WindowState = System.Windows.WindowState.Minimized
+                ElseIf MainWindowInstance.WindowState = System.Windows.WindowState.Minimized Then
+                    MainWindowInstance.WindowState = System.Windows.WindowState.Normal
                 End If
 
         End Select
@@ -1444,7 +1444,7 @@ Public Class SimConnect
     End Sub
 
     Private Sub Form1_Load(sender As Object, e As EventArgs) Handles MyBase.Load
-        F2 = Me
+        SimConnectInstance = Me
     End Sub
 
     ' добивание до заданного формата байт-кода полученным byte-кодом
@@ -1548,7 +1548,7 @@ Public Class SimConnect
                     fsx_simconnect.TransmitClientEvent(0, SimConnect.Event_id.EVENT_COLLECTIVE_DECR, 0, SimConnect.Group_id.GROUP0, SIMCONNECT_EVENT_FLAG.GROUPID_IS_PRIORITY)
                 Next
             End If
-            F1.ThrottleSlider.Value = CInt(s1.Collective_position)
+            MainWindowInstance.ThrottleSlider.Value = CInt(s1.Collective_position)
         End If
     End Sub
     ''' <summary>
@@ -1802,11 +1802,11 @@ Public Class SimConnect
     ''' Also resets the profile line start to (7, 0), the left margin every x position uses.
     ''' </summary>
     Public Sub Очищаем_экран_от_предыдущего_плана()
-        If F1.План_полета_панель.Children.Count > 0 Then
-            F1.План_полета_панель.Children.Clear()
+        If MainWindowInstance.План_полета_панель.Children.Count > 0 Then
+            MainWindowInstance.План_полета_панель.Children.Clear()
         End If
-        If F1.CanvasFlightplan.Children.Count > 0 Then
-            F1.CanvasFlightplan.Children.Clear()
+        If MainWindowInstance.CanvasFlightplan.Children.Count > 0 Then
+            MainWindowInstance.CanvasFlightplan.Children.Clear()
         End If
         Array.Clear(Waypoint_label_arr, 0, 100)
         Array.Clear(Вертикальный_пунктир_arr, 0, 100)
@@ -1815,8 +1815,8 @@ Public Class SimConnect
         Y1_линии_плана = 0
     End Sub
     Public Sub Очищаем_экран_trackline()
-        If F1.CanvasTrackline.Children.Count > 0 Then
-            F1.CanvasTrackline.Children.Clear()
+        If MainWindowInstance.CanvasTrackline.Children.Count > 0 Then
+            MainWindowInstance.CanvasTrackline.Children.Clear()
         End If
     End Sub
     ''' <summary>
@@ -1837,12 +1837,12 @@ Public Class SimConnect
             Case Else
                 Высота_холста = 80
         End Select
-        F1.CanvasVT.Height = Высота_холста
+        MainWindowInstance.CanvasVT.Height = Высота_холста
         Dim Группа_для_инверсии As TransformGroup
         Группа_для_инверсии = New TransformGroup
         Группа_для_инверсии.Children.Add(New ScaleTransform(1, -1))
-        Группа_для_инверсии.Children.Add(New TranslateTransform(0, F1.CanvasVT.Height))
-        F1.CanvasVT.RenderTransform = Группа_для_инверсии
+        Группа_для_инверсии.Children.Add(New TranslateTransform(0, MainWindowInstance.CanvasVT.Height))
+        MainWindowInstance.CanvasVT.RenderTransform = Группа_для_инверсии
         ' The 18000 ft line appears only when cruise is above it. The ATC level gets its own line
         ' only when it differs from the computed cruise.
         If cruising_altitude > 18000 Then
@@ -1861,17 +1861,17 @@ Public Class SimConnect
             Дистанция_накопительная += Waypoints(i, 4)
             Waypoint_label(i)
         Next
-        F1.Plane_icon = New Shapes.Path
-        F1.Plane_icon.Data = F1.FindResource("Plane_icon_Geometry")
-        F1.Plane_icon.Fill = New SolidColorBrush(Color.FromRgb(251, 117, 233))
-        F1.Plane_icon.Width = 15.429
-        F1.Plane_icon.Height = 4.086
-        F1.Plane_icon.Stretch = Stretch.Fill
-        F1.Plane_icon.SnapsToDevicePixels = False
-        F1.CanvasFlightplan.Children.Add(F1.Plane_icon)
+        MainWindowInstance.Plane_icon = New Shapes.Path
+        MainWindowInstance.Plane_icon.Data = MainWindowInstance.FindResource("Plane_icon_Geometry")
+        MainWindowInstance.Plane_icon.Fill = New SolidColorBrush(Color.FromRgb(251, 117, 233))
+        MainWindowInstance.Plane_icon.Width = 15.429
+        MainWindowInstance.Plane_icon.Height = 4.086
+        MainWindowInstance.Plane_icon.Stretch = Stretch.Fill
+        MainWindowInstance.Plane_icon.SnapsToDevicePixels = False
+        MainWindowInstance.CanvasFlightplan.Children.Add(MainWindowInstance.Plane_icon)
         ' The icon starts at the end of the profile line until tick 9 places it.
-        F1.Plane_icon.RenderTransform = New TranslateTransform(X1_линии_плана - 7, Y1_линии_плана)
-        F1.Навешивание_событий_на_вертикальные_пунктиры()
+        MainWindowInstance.Plane_icon.RenderTransform = New TranslateTransform(X1_линии_плана - 7, Y1_линии_плана)
+        MainWindowInstance.Навешивание_событий_на_вертикальные_пунктиры()
         Профиль_полета_нарисован = True
 
     End Sub
@@ -1883,7 +1883,7 @@ Public Class SimConnect
     Public Sub Waypoint_label(ByVal Индекс As Integer)
         Waypoint_label_count += 1
         Waypoint_arrow_arr(Waypoint_label_count) = New Shapes.Path
-        Waypoint_arrow_arr(Waypoint_label_count).Data = F1.FindResource("Arrow_Geometry")
+        Waypoint_arrow_arr(Waypoint_label_count).Data = MainWindowInstance.FindResource("Arrow_Geometry")
         Waypoint_arrow_arr(Waypoint_label_count).Fill = New SolidColorBrush(Color.FromRgb(251, 117, 233))
         Waypoint_arrow_arr(Waypoint_label_count).Width = 13.025
         Waypoint_arrow_arr(Waypoint_label_count).Height = 5.767
@@ -1915,19 +1915,19 @@ Public Class SimConnect
             Waypoint_label_arr(Waypoint_label_count).AddHandler(Label.MouseDownEvent, New MouseButtonEventHandler(AddressOf Обработчик_информация_об_аэропорте))
         End If
 
-        F1.План_полета_панель.Children.Add(Waypoint_arrow_arr(Waypoint_label_count))
-        F1.План_полета_панель.Children.Add(Waypoint_label_arr(Waypoint_label_count))
+        MainWindowInstance.План_полета_панель.Children.Add(Waypoint_arrow_arr(Waypoint_label_count))
+        MainWindowInstance.План_полета_панель.Children.Add(Waypoint_label_arr(Waypoint_label_count))
     End Sub
 
     Public Sub Обработчик_информация_об_аэропорте(ByVal На_кого_нажали As Object, ByVal e As System.EventArgs)
         ' Recovers the waypoint index from the name given in Waypoint_label.
         Dim Номер_точки_маршрута As Integer = Val(На_кого_нажали.Name.Replace("WPL", ""))
-        F1.Сброс_выбора_экрана()
-        F1.ЭкранAPTINFO.Visibility = Visibility.Visible
-        F1.TextBlock_Destination.Visibility = Visibility.Visible
-        F1.ICAOTextBox.Visibility = Visibility.Collapsed
-        F1.lblFIND.Visibility = Visibility.Collapsed
-        F1.Читаем_ARPT_RWY(Waypoints(Номер_точки_маршрута, 0))
+        MainWindowInstance.Сброс_выбора_экрана()
+        MainWindowInstance.ЭкранAPTINFO.Visibility = Visibility.Visible
+        MainWindowInstance.TextBlock_Destination.Visibility = Visibility.Visible
+        MainWindowInstance.ICAOTextBox.Visibility = Visibility.Collapsed
+        MainWindowInstance.lblFIND.Visibility = Visibility.Collapsed
+        MainWindowInstance.Читаем_ARPT_RWY(Waypoints(Номер_точки_маршрута, 0))
 
     End Sub
     ''' <summary>
@@ -1943,7 +1943,7 @@ Public Class SimConnect
         Линия_плана.Y1 = Y1_линии_плана
         Линия_плана.X2 = X2
         Линия_плана.Y2 = Y2
-        F1.CanvasFlightplan.Children.Add(Линия_плана)
+        MainWindowInstance.CanvasFlightplan.Children.Add(Линия_плана)
         Panel.SetZIndex(Линия_плана, -1)
         X1_линии_плана = X2
         Y1_линии_плана = Y2
@@ -1973,7 +1973,7 @@ Public Class SimConnect
             TrackLine.Y1 = Y1_TrackLine
             TrackLine.X2 = X2
             TrackLine.Y2 = Y2
-            F1.CanvasTrackline.Children.Add(TrackLine)
+            MainWindowInstance.CanvasTrackline.Children.Add(TrackLine)
             Panel.SetZIndex(TrackLine, -1)
         End If
         X1_TrackLine = X2
@@ -1991,7 +1991,7 @@ Public Class SimConnect
         Вертикальный_пунктир_arr(Количество_вертикальных_пунктиров).Y1 = 0
         Вертикальный_пунктир_arr(Количество_вертикальных_пунктиров).X2 = X2
         Вертикальный_пунктир_arr(Количество_вертикальных_пунктиров).Y2 = Y2
-        F1.CanvasFlightplan.Children.Add(Вертикальный_пунктир_arr(Количество_вертикальных_пунктиров))
+        MainWindowInstance.CanvasFlightplan.Children.Add(Вертикальный_пунктир_arr(Количество_вертикальных_пунктиров))
         Panel.SetZIndex(Вертикальный_пунктир_arr(Количество_вертикальных_пунктиров), -1)
 
     End Sub
@@ -2009,7 +2009,7 @@ Public Class SimConnect
         Горизонтальный_пунктир.Y1 = Y2 * Множитель_по_высоте
         Горизонтальный_пунктир.X2 = 327
         Горизонтальный_пунктир.Y2 = Y2 * Множитель_по_высоте
-        F1.CanvasFlightplan.Children.Add(Горизонтальный_пунктир)
+        MainWindowInstance.CanvasFlightplan.Children.Add(Горизонтальный_пунктир)
         Panel.SetZIndex(Горизонтальный_пунктир, -1)
 
         Dim Шторка_под_надписью As New Rectangle
@@ -2030,8 +2030,8 @@ Public Class SimConnect
         Надпись_эшелон.RenderTransform = Группа_для_инверсии
 
         Шторка_под_надписью.RenderTransform = Группа_для_инверсии
-        F1.CanvasFlightplan.Children.Add(Шторка_под_надписью)
-        F1.CanvasFlightplan.Children.Add(Надпись_эшелон)
+        MainWindowInstance.CanvasFlightplan.Children.Add(Шторка_под_надписью)
+        MainWindowInstance.CanvasFlightplan.Children.Add(Надпись_эшелон)
 
     End Sub
     Public Sub Горизонтальный_пунктир_Эшелон_АТС(ByVal Y2 As Integer)
@@ -2044,7 +2044,7 @@ Public Class SimConnect
         Горизонтальный_пунктир.Y1 = Y2 * Множитель_по_высоте
         Горизонтальный_пунктир.X2 = 327
         Горизонтальный_пунктир.Y2 = Y2 * Множитель_по_высоте
-        F1.CanvasFlightplan.Children.Add(Горизонтальный_пунктир)
+        MainWindowInstance.CanvasFlightplan.Children.Add(Горизонтальный_пунктир)
         Panel.SetZIndex(Горизонтальный_пунктир, -1)
 
         Dim Шторка_под_надписью As New Rectangle
@@ -2065,8 +2065,8 @@ Public Class SimConnect
         Надпись_эшелон.RenderTransform = Группа_для_инверсии
 
         Шторка_под_надписью.RenderTransform = Группа_для_инверсии
-        F1.CanvasFlightplan.Children.Add(Шторка_под_надписью)
-        F1.CanvasFlightplan.Children.Add(Надпись_эшелон)
+        MainWindowInstance.CanvasFlightplan.Children.Add(Шторка_под_надписью)
+        MainWindowInstance.CanvasFlightplan.Children.Add(Надпись_эшелон)
 
     End Sub
     ''' <summary>
@@ -2355,8 +2355,8 @@ Public Class SimConnect
     ''' of descent and ground speed is positive; otherwise it shows 00:00 and clears the dial.
     ''' </summary>
     Public Sub Расчет_времени_до_точки_начала_снижения()
-        If F1.Часы.Children.Count > 0 Then
-            F1.Часы.Children.Clear()
+        If MainWindowInstance.Часы.Children.Count > 0 Then
+            MainWindowInstance.Часы.Children.Clear()
         End If
         Dim Дистанция_далекая As Double
         If Индекс_следующей_точки_маршрута <= Индекс_точки_начала_снижения And s1.Ground_Velocity > 0 Then
@@ -2374,9 +2374,9 @@ Public Class SimConnect
             Catch
             End Try
             If Время_до_точки_начала_снижения > 0 Then
-                F1.TOD.Text = Форматированное_время(Время_до_точки_начала_снижения * 60)
+                MainWindowInstance.TOD.Text = Форматированное_время(Время_до_точки_начала_снижения * 60)
             Else
-                F1.TOD.Text = "00:00"
+                MainWindowInstance.TOD.Text = "00:00"
             End If
             Количество_секторов = (Время_до_точки_начала_снижения - 1) * 5 'По 12 секунд условно каждый сектор
             ' Five sectors per minute at 1.21° each, starting from the minute hand. With 7
@@ -2385,15 +2385,15 @@ Public Class SimConnect
             If Количество_секторов > 300 Then Количество_секторов = 300
             For i = 0 To Количество_секторов
                 Dim Path_sectors As New Shapes.Path
-                Path_sectors.Data = F1.FindResource("Сектор")
+                Path_sectors.Data = MainWindowInstance.FindResource("Сектор")
                 Path_sectors.Fill = New SolidColorBrush(Color.FromRgb(117, 119, 141))
                 Path_sectors.RenderTransform = New RotateTransform(i * 1.21 + Угол_минутной_стрелки_для_время_TOD, 35, 35)
-                F1.Часы.Children.Add(Path_sectors)
+                MainWindowInstance.Часы.Children.Add(Path_sectors)
             Next
         Else
-            F1.TOD.Text = "00:00"
-            If F1.Часы.Children.Count > 0 Then
-                F1.Часы.Children.Clear()
+            MainWindowInstance.TOD.Text = "00:00"
+            If MainWindowInstance.Часы.Children.Count > 0 Then
+                MainWindowInstance.Часы.Children.Clear()
             End If
         End If
     End Sub
@@ -2410,9 +2410,9 @@ Public Class SimConnect
                 Vs_нужная = Перепад_высоты * s1.Ground_Velocity / (Дистанция_далекая * 60)
             Catch
             End Try
-            F1.VSmy.Text = CInt(Vs_нужная)
-            F1.VSSlider.SelectionStart = 38 + Vs_нужная / 100
-            F1.VSSlider.SelectionEnd = 40 + Vs_нужная / 100
+            MainWindowInstance.VSmy.Text = CInt(Vs_нужная)
+            MainWindowInstance.VSSlider.SelectionStart = 38 + Vs_нужная / 100
+            MainWindowInstance.VSSlider.SelectionEnd = 40 + Vs_нужная / 100
         End If
     End Sub
     ''' <summary>
@@ -2445,7 +2445,7 @@ Public Class SimConnect
     ''' redraw starts its arrays at index 0.
     ''' </summary>
     Public Sub Читаем_план_полета()
-        F1.Первое_включение_информации_об_аэропорте = False
+        MainWindowInstance.Первое_включение_информации_об_аэропорте = False
         If File.Exists(Файл_плана_полета) Then
 
             Dim Кодировка As Encoding = Encoding.GetEncoding(1251)
@@ -2544,16 +2544,16 @@ Public Class SimConnect
         ' either case.
         If Тик_SimStart = Пауза_на_время_загрузки_сима - 1 Then
             If Waypoint_count = 0 Then
-                F1.Таблица_полос.Children.Clear()
+                MainWindowInstance.Таблица_полос.Children.Clear()
 
                 Try
                     Заполняем_массив_NearestApt_из_ARPT_RWY()
                 Catch ex As Exception
                     Добавление_записи_в_лог("Exception Try fill_arrow_NearestApt_из_ARPT_RWY(): " & ex.Message)
                 End Try
-                If F1.ЭкранVT.Visibility = Visibility.Visible Then
-                    F1.ЭкранVT.Visibility = Visibility.Collapsed
-                    F1.ЭкранAPTINFO.Visibility = Visibility.Visible
+                If MainWindowInstance.ЭкранVT.Visibility = Visibility.Visible Then
+                    MainWindowInstance.ЭкранVT.Visibility = Visibility.Collapsed
+                    MainWindowInstance.ЭкранAPTINFO.Visibility = Visibility.Visible
                 End If
             End If
             Очищаем_экран_trackline()
@@ -2621,7 +2621,7 @@ Public Class SimConnect
                             Группа_для_преобразований.Children.Add(New ScaleTransform(-1, 1))
                             Группа_для_преобразований.Children.Add(New TranslateTransform(Смещение_влево + 7, Смещение_вверх))
                         End If
-                        F1.Plane_icon.RenderTransform = Группа_для_преобразований
+                        MainWindowInstance.Plane_icon.RenderTransform = Группа_для_преобразований
                         TrackLine(Смещение_влево, Смещение_вверх)
                         ' Needs one arrow for every row from 0 to Waypoint_count; the profile
                         ' redraw creates them.
@@ -2632,12 +2632,12 @@ Public Class SimConnect
                         ' Remaining distance in km: the legs after the next point plus the direct
                         ' distance to it. It is shown in nm.
                         Dim Таблица_расстояний_к_точкам_маршрута As Integer = Дистанция_от_точки_до_конца_маршрута(Индекс_следующей_точки_маршрута) + Waypoints(Индекс_следующей_точки_маршрута, 5)
-                        F1.DIS.Text = CInt(Таблица_расстояний_к_точкам_маршрута * 0.539957)
+                        MainWindowInstance.DIS.Text = CInt(Таблица_расстояний_к_точкам_маршрута * 0.539957)
                         Try
                             If s1.Ground_Velocity > 0 Then
                                 ' nm × 3600 / kt gives seconds: 300 nm at 450 kt gives 2400 s,
                                 ' shown as "00:40". Skipped while ground speed is 0.
-                                F1.ETA.Text = Форматированное_время(Таблица_расстояний_к_точкам_маршрута * 0.539957 * 3600 / s1.Ground_Velocity)
+                                MainWindowInstance.ETA.Text = Форматированное_время(Таблица_расстояний_к_точкам_маршрута * 0.539957 * 3600 / s1.Ground_Velocity)
                             End If
                         Catch ex As Exception
                         End Try
@@ -2649,7 +2649,7 @@ Public Class SimConnect
 
         ' Тик cycles through 0–9.
         If Тик < 9 Then Тик += 1 Else Тик = 0
-        If Тик_SimStart > Пауза_на_время_загрузки_сима - 1 And F1.ЭкранTCAS.Visibility = Visibility.Visible Then TCAS()
+        If Тик_SimStart > Пауза_на_время_загрузки_сима - 1 And MainWindowInstance.ЭкранTCAS.Visibility = Visibility.Visible Then TCAS()
     End Sub
     ''' <summary>
     ''' Runs every 5 s. Each aircraft-state packet sets Связь_с_симом_есть; if none arrived since

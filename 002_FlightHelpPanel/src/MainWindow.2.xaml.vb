@@ -14,15 +14,20 @@ Partial Public Class MainWindow
     ''' These are declared without a type, so their shadow properties are resolved at run time on
     ''' whatever object was assigned.
     ''' </summary>
-    Dim Button_Revers_shadow, Button_Neutral_shadow
+    Dim Button_Revers_shadow = New Effects.DropShadowEffect, Button_Neutral_shadow = New Effects.DropShadowEffect
     Public Runway_Count As Integer 'общее количество полос в выбранном аэропорту
-    Public файл_ARPT_DATA
+    Public файл_ARPT_DATA As String
     Dim файл_NDB_DATA
+
+    Private Sub Window_loaded(sender As Object, e As RoutedEventArgs)
+        файл_ARPT_DATA = StartUpPath & "ARPT_DATA.txt"
+        файл_NDB_DATA = StartUpPath & "NDB_DATA.txt"
+    End Sub
     ''' <summary>
     ''' Each row needs at least 12 columns: 0-3 hold display text, 4-5 the runway position, 6-9 two
     ''' points along the reciprocal course, and 10-11 the beacon text.
     ''' </summary>
-    Dim Runways(,) As String ' все данные Dim 50 Runways, 
+    Dim Runways(50, 11) As String ' все данные Dim 50 Runways, 
     Dim Уникальность_ячейки As Integer 'через эту переменную отдельным событиям присваиваются уникальные имена, это нужно для определения кто вызвал событие
 
 #Region "Пункты меню VB, ARPT, TCAS, Settings"

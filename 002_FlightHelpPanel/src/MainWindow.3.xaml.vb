@@ -10,7 +10,7 @@ Imports Microsoft.FlightSimulator.SimConnect
 Partial Public Class MainWindow
     Inherits System.Windows.Window
 
-    Private ReadOnly Файл_настроек As String
+    Private ReadOnly Файл_настроек As String = Environment.GetEnvironmentVariable("appdata") & "\AlmeTo\FHP\FHPsettings.bin"
     Private Новое_сочетание_клавиш As String
     Dim Введенное_в_FHP_сочетание_клавиш As String
     Public Сохраненное_в_FHP_сочетание_клавиш As String
@@ -322,6 +322,8 @@ Partial Public Class MainWindow
     End Sub
 
     Private Sub ТранспGEAR_click(ByVal sender As Object, ByVal e As System.Windows.Input.MouseButtonEventArgs) Handles ТранспGEAR.MouseDown
+        SimConnectInstance.Шасси()
+        Exit Sub
     End Sub
     Private Sub ТранспSPDBRK_click(ByVal sender As Object, ByVal e As System.Windows.Input.MouseButtonEventArgs) Handles ТранспSPDBRK.MouseDown
         SimConnectInstance.Спойлеры()

@@ -61,6 +61,17 @@ Partial Public Class MainWindow
     Friend WithEvents Блокировка As Global.System.Windows.Controls.Border
 
     <Global.System.Diagnostics.DebuggerNonUserCodeAttribute(),  _
+     Global.System.CodeDom.Compiler.GeneratedCodeAttribute("PresentationBuildTasks", "4.0.0.0")>  _
+    Public Sub InitializeComponent() Implements Global.System.Windows.Markup.IComponentConnector.InitializeComponent
+        If _contentLoaded Then
+            Return
+        End If
+        _contentLoaded = True
+        Dim resourceLocater As Global.System.Uri = New Global.System.Uri("/FlightHelpPanel;component/mainwindow.xaml", Global.System.UriKind.Relative)
+        Global.System.Windows.Application.LoadComponent(Me, resourceLocater)
+    End Sub
+
+    <Global.System.Diagnostics.DebuggerNonUserCodeAttribute(),  _
      Global.System.CodeDom.Compiler.GeneratedCodeAttribute("PresentationBuildTasks", "4.0.0.0"),  _
      Global.System.ComponentModel.EditorBrowsableAttribute(Global.System.ComponentModel.EditorBrowsableState.Never)>  _
     Public Sub Connect(ByVal connectionId As Integer, ByVal target As Object) Implements Global.System.Windows.Markup.IComponentConnector.Connect

@@ -89,6 +89,10 @@ Partial Public Class MainWindow
 
     End Sub
 #Region "ОПРЕДЕЛЯЕМ ПЕРЕМЕННЫЕ ОКОН"
+    Private Const Использовать_защиту As Boolean = True
+    Private ReadOnly Имя_пользователя As String = Environment.UserName
+    Private ReadOnly Имя_компьютера As String = Environment.MachineName
+    Private ReadOnly assemblyVersion As String = My.Application.Info.Version.ToString
     Public Function Файл_настроек_корректный() As Boolean
         If File.Exists(Файл_настроек) Then
             Dim content_Токен_Защиты As String
@@ -128,6 +132,8 @@ Partial Public Class MainWindow
         Шифрование_строки = NewStroka
     End Function
 #End Region
+    Private Уже_спрашивали As Boolean
+    Private Симулятор_запущен As Boolean
     Public Sub Проверка_запущен_ли_симулятор()
         Dim area As Process() = Process.GetProcessesByName(IO.Path.GetFileNameWithoutExtension("FlightSimulator"))
         If area.Length > 0 Then
@@ -163,7 +169,7 @@ Partial Public Class MainWindow
                                 .FileName = "fslauncher.dll",
                                 .CreateNoWindow = True,
                                 .UseShellExecute = False}
-        Diagnostics.Process.Start(Запускатель_Process)
+        System.Diagnostics.Process.Start(Запускатель_Process)
         System.Threading.Thread.Sleep(1000) ' Ждем секунду
         ' Прибиваем программу-лаунчер
         For Each proc In Process.GetProcesses
@@ -187,7 +193,7 @@ Partial Public Class MainWindow
             Content.Close()
 
             If File.Exists(Path_Simulator) Then
-                Diagnostics.Process.Start(Path_Simulator, "-fastlaunch")
+                System.Diagnostics.Process.Start(Path_Simulator, "-fastlaunch")
             End If
         End If
 
@@ -264,6 +270,7 @@ Partial Public Class MainWindow
             FileClose(1)
         End If
     End Sub
+    Private isWiden As Boolean
     Private Sub window_initiateWiden(sender As Object, e As MouseEventArgs)
         isWiden = True
     End Sub
@@ -289,6 +296,7 @@ Partial Public Class MainWindow
 
         End Try
     End Sub
+    Private Контент_информационного_окна As String
     Private Sub Отображение_информации(sender As Object, e As MouseButtonEventArgs) Handles btnNewVersionConInfo.MouseDown
         Экран_Служебное_модальное_окно.Visibility = Visibility.Visible
         Select Case sender.Name
@@ -317,6 +325,8 @@ Partial Public Class MainWindow
 
         ContentInformationText.Text = Контент_информационного_окна
     End Sub
+    Private Что_нового_в_новой_версии As String
+    Private Данные_о_новой_версии() As String
     Public Sub Проверка_новой_версии()
         Dim FHP As New WebClient
 
@@ -351,6 +361,7 @@ Partial Public Class MainWindow
 
         End If
     End Sub
+    Private ReadOnly InstallerPath As String = IO.Path.Combine(IO.Path.GetTempPath(), "FHPInstall.exe")
     Private Sub Download_and_install(sender As Object, e As MouseButtonEventArgs)
         NewVersionBlock.Visibility = Visibility.Hidden
         DownloadProgressBar.Visibility = Visibility.Visible

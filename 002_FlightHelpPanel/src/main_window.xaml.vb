@@ -18,14 +18,15 @@ Partial Public Class MainWindow
     ''' Prevents the TCAS blink from being restarted on every call while it is already running.
     ''' </summary>
     Private Анимация_уже_запущена As Boolean
-    Private Анимация
-    Private StartUpPath
+    Public Первое_включение_информации_об_аэропорте As Boolean
+    Private Анимация As New DoubleAnimation
+    Private StartUpPath = AppDomain.CurrentDomain.BaseDirectory
 
     ''' <summary>
     ''' Number of valid entries at the start of Изображения. Later slots are unused.
     ''' </summary>
     Private Число_изображений_в_папке As Integer
-    Private Изображения() As String   'Список файлов изображений в папке TEXTURES
+    Private Изображения(1000) As String   'Список файлов изображений в папке TEXTURES
     ''' <summary>
     ''' Zero-based, kept below Число_изображений_в_папке whenever there are images.
     ''' </summary>
@@ -34,6 +35,8 @@ Partial Public Class MainWindow
 #End Region
 
 #Region " Элементы окна "
+
+    Public Plane_icon As System.Windows.Shapes.Path
 
 #End Region
 

@@ -352,7 +352,7 @@ Public Class MainWindow
 
             FilePut(1, CDbl(200), 10) ' Положение формы: X -> 10
             FilePut(1, CDbl(200), 11) ' Положение формы: Y -> 11
-            FilePut(1, "LeftCtrl+x", 12) ' Клавиши показа FHP => 12
+            FilePut(1, "LeftCtrl+X", 12) ' Клавиши показа FHP => 12
             FilePut(1, "", 13) ' Перелистывание НП => 13
             FilePut(1, "", 14) ' Перелистывание ТП => 14
             FilePut(1, "", 15) ' Скролинг ПП => 15

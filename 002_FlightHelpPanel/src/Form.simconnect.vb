@@ -205,7 +205,7 @@ Public Class SimConnect
     Public NearestApt(3000, 3) As String
     Dim NearestApt_Count As Integer
     ''' <summary>
-    ''' Sent to the sim in metres and drawn at 90 px per whole km after rounding.
+    ''' Sent to the sim in metres; the full range is drawn 90 px from the centre.
     ''' </summary>
     Public Радиус_действия_TCAS_nm As Double = 1.0
     Public Выбранный_объект_трафика As Integer = 0
@@ -698,8 +698,8 @@ Public Class SimConnect
             Next
         Next
 
-        ' Only lists of more than 11 entries are cut to 10; 11 or fewer are shown in full.
-        If NearestApt_Count - 1 > 10 Then
+        ' Lists of more than 10 entries are cut to 10; 10 or fewer are shown in full.
+        If NearestApt_Count > 10 Then
             NearestApt_Count = 10
         End If
 
@@ -954,14 +954,14 @@ Public Class SimConnect
     End Sub
     Public Sub Рисование_объекта_трафика(Индекс As Integer)
         Dim Высота_шкалы_TCAS_в_пикселах As Integer = 90
-        ' This is an Integer, so 1 nm becomes 2 km (1.852 rounded). With 90 px, the scale is then
-        ' 45 px per km.
-        Dim Множитель_TCAS As Integer = Радиус_действия_TCAS_nm * 1.852
+        ' The range in km, unrounded, so 1 nm is 1.852 km. With 90 px, the scale is then about
+        ' 48.6 px per km.
+        Dim Множитель_TCAS As Double = Радиус_действия_TCAS_nm * 1.852
         Dim Мастштаб As Double = Высота_шкалы_TCAS_в_пикселах / Множитель_TCAS
         Dim Курс_на_объект As Double = Traffic(Индекс, 13) - s1.Heading
         ' The bearing relative to own heading becomes screen offsets, with cos going up and sin
-        ' going right. A target 1 km dead ahead at 1 nm range sits at top 95 − 45 = 50 and left
-        ' 103.
+        ' going right. A target 1 km dead ahead at 1 nm range sits at top 95 − 48.6, about 46, and
+        ' left 103.
         Dim В_пикселах_по_вертикали As Double = 95 - Traffic(Индекс, 12) * Math.Cos(градусы_в_радианы(Курс_на_объект)) * Мастштаб
         Dim В_пикселах_по_горизонтали As Double = 103 + Traffic(Индекс, 12) * Math.Sin(градусы_в_радианы(Курс_на_объект)) * Мастштаб
         Dim Цвет_объекта As New SolidColorBrush(Colors.White)
@@ -1519,8 +1519,8 @@ Public Class SimConnect
     ''' <summary>
     ''' For airplanes, all four levers get the same value and the whole s1 is written. For
     ''' helicopters, the collective moves in steps of 5 by increment or decrement events. The loop
-    ''' runs once more than the step count, so going from 60 to 40 gives 4 steps and sends 5
-    ''' decrements, and equal values still send one.
+    ''' runs once per step, so going from 60 to 40 gives 4 steps and sends 4 decrements, and equal
+    ''' values send none.
     ''' </summary>
     Public Sub SetSliderThrottleValue(ByVal Value As Integer)
         If s1.Category = "Airplane" Then
@@ -1540,11 +1540,11 @@ Public Class SimConnect
             Dim Шаг_изменения As Integer = (s1.Collective_position - Value) / 5
             If Шаг_изменения < 0 Then
                 Шаг_изменения = -Шаг_изменения
-                For i = 0 To Шаг_изменения
+                For i = 1 To Шаг_изменения
                     fsx_simconnect.TransmitClientEvent(0, SimConnect.Event_id.EVENT_COLLECTIVE_INCR, 0, SimConnect.Group_id.GROUP0, SIMCONNECT_EVENT_FLAG.GROUPID_IS_PRIORITY)
                 Next
             Else
-                For i = 0 To Шаг_изменения
+                For i = 1 To Шаг_изменения
                     fsx_simconnect.TransmitClientEvent(0, SimConnect.Event_id.EVENT_COLLECTIVE_DECR, 0, SimConnect.Group_id.GROUP0, SIMCONNECT_EVENT_FLAG.GROUPID_IS_PRIORITY)
                 Next
             End If

@@ -275,6 +275,7 @@ Partial Public Class MainWindow
 
             For a = 0 To Runway_Count - 1
                 NDB_OK = 0
+                Array.Clear(B2, 0, 4)
                 For INDEX = 0 To ТЕКУЩИЙ_КАНАТ - 1
                     If SimConnectInstance.Дистанция(NDB(INDEX, 2), NDB(INDEX, 3), Runways(a, 6), Runways(a, 7)) <= 1.2 Then
                         B2(NDB_OK, 0) = NDB(INDEX, 0)
@@ -299,20 +300,18 @@ Partial Public Class MainWindow
                     Next
                     Runways(a, 10) = B2(найболее_далекая, 1) & "    " & B2(найболее_далекая, 0)
                 Else
-                    ' With exactly one candidate, it is row 0.
+                    ' With exactly one candidate, it is row 0; with none, row 0 is empty and so is the cell.
                     Runways(a, 10) = B2(0, 1) & "    " & B2(0, 0)
                 End If
             Next
 
             NDB_OK = 0
-            ' Only the first four elements in storage order are cleared, which are columns 0-3 of
-            ' row 0.
-            Array.Clear(B2, 0, 4)
 
             ' This repeats the search for the second point, columns 8 and 9, and fills column 11.
             ' The choice between candidates is still measured to the runway position.
             For a = 0 To Runway_Count - 1
                 NDB_OK = 0
+                Array.Clear(B2, 0, 4)
                 For INDEX = 0 To ТЕКУЩИЙ_КАНАТ - 1
                     If SimConnectInstance.Дистанция(NDB(INDEX, 2), NDB(INDEX, 3), Runways(a, 8), Runways(a, 9)) <= 1.2 Then
                         B2(NDB_OK, 0) = NDB(INDEX, 0)

@@ -380,10 +380,10 @@ Public Class MainWindow
 
     ' Checking the version using >= enables forward compatibility.
     Private Function CheckFor45PlusVersion(releaseKey As Integer) As String
-        If (releaseKey >= 528040) Then
-            Return "4.9 or later"
-        ElseIf (releaseKey >= 528372) Then
-            Return "4.8.4"
+        If (releaseKey >= 533320) Then
+            Return "4.8.1 or later"
+        ElseIf (releaseKey >= 528040) Then
+            Return "4.8"
         ElseIf (releaseKey >= 461808) Then
             Return "4.7.2"
         ElseIf (releaseKey >= 461308) Then
@@ -448,7 +448,7 @@ Public Class MainWindow
         My.Computer.Registry.LocalMachine.CreateSubKey("Software\Microsoft\Windows\CurrentVersion\Uninstall\FlightHelpPanel").SetValue("DisplayIcon", Путь_установки & "\" & "FHPUninstall.exe")
         My.Computer.Registry.LocalMachine.CreateSubKey("Software\Microsoft\Windows\CurrentVersion\Uninstall\FlightHelpPanel").SetValue("NoModify", "1", Microsoft.Win32.RegistryValueKind.DWord)
         My.Computer.Registry.LocalMachine.CreateSubKey("Software\Microsoft\Windows\CurrentVersion\Uninstall\FlightHelpPanel").SetValue("NoRepair", "1", Microsoft.Win32.RegistryValueKind.DWord)
-        My.Computer.Registry.LocalMachine.CreateSubKey("Software\Microsoft\Windows\CurrentVersion\Uninstall\FlightHelpPanel").SetValue("InstallLocation", Путь_установки & "\" & "FlightHelpPanel.exe", Microsoft.Win32.RegistryValueKind.ExpandString)
+        My.Computer.Registry.LocalMachine.CreateSubKey("Software\Microsoft\Windows\CurrentVersion\Uninstall\FlightHelpPanel").SetValue("InstallLocation", Путь_установки, Microsoft.Win32.RegistryValueKind.ExpandString)
 
     End Sub
 

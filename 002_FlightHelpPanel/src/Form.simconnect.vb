@@ -655,28 +655,28 @@ Public Class SimConnect
             '200 nm - это примерно 0.1 радиан в широте и 0.2 в долготе
             Dim Радиус = 0.1
 
-            Dim sr As New StreamReader(MainWindowInstance.файл_ARPT_DATA)
-            Do While sr.Peek <> -1
-                Dim ReadLineS As String = sr.ReadLine()
-                If ReadLineS.StartsWith("AP;") Then
-                    Dim tempval As String() = ReadLineS.Split(";")
-                    Dim Переменная_1 As String = Trim(tempval(1))
-                    Dim Переменная_2 As Double = SimConnectInstance.градусы_в_радианы(Val(Trim(tempval(3))))
-                    Dim Переменная_3 As Double = SimConnectInstance.градусы_в_радианы(Val(Trim(tempval(4))))
+            Using sr As New StreamReader(MainWindowInstance.файл_ARPT_DATA)
+                Do While sr.Peek <> -1
+                    Dim ReadLineS As String = sr.ReadLine()
+                    If ReadLineS.StartsWith("AP;") Then
+                        Dim tempval As String() = ReadLineS.Split(";")
+                        Dim Переменная_1 As String = Trim(tempval(1))
+                        Dim Переменная_2 As Double = SimConnectInstance.градусы_в_радианы(Val(Trim(tempval(3))))
+                        Dim Переменная_3 As Double = SimConnectInstance.градусы_в_радианы(Val(Trim(tempval(4))))
 
-                    ' The box is ±0.1 rad of latitude (about 5.7°) and ±0.2 rad of longitude
-                    ' (about 11.5°).
-                    If Math.Abs(s2.Latitude - Переменная_2) < Радиус And Math.Abs(s2.Longitude - Переменная_3) < Радиус * 2 Then
-                        NearestApt(NearestApt_Count, 0) = Переменная_1
-                        NearestApt(NearestApt_Count, 1) = Дистанция(s2.Latitude, s2.Longitude, Переменная_2, Переменная_3) * 0.539957 'Nm
-                        NearestApt(NearestApt_Count, 2) = Курс_на_точку(s2.Latitude, s2.Longitude, Переменная_2, Переменная_3)
-                        ' More than 3001 airports in the box overflow the array and throw; the
-                        ' caller logs it.
-                        NearestApt_Count += 1
+                        ' The box is ±0.1 rad of latitude (about 5.7°) and ±0.2 rad of longitude
+                        ' (about 11.5°).
+                        If Math.Abs(s2.Latitude - Переменная_2) < Радиус And Math.Abs(s2.Longitude - Переменная_3) < Радиус * 2 Then
+                            NearestApt(NearestApt_Count, 0) = Переменная_1
+                            NearestApt(NearestApt_Count, 1) = Дистанция(s2.Latitude, s2.Longitude, Переменная_2, Переменная_3) * 0.539957 'Nm
+                            NearestApt(NearestApt_Count, 2) = Курс_на_точку(s2.Latitude, s2.Longitude, Переменная_2, Переменная_3)
+                            ' More than 3001 airports in the box overflow the array and throw; the
+                            ' caller logs it.
+                            NearestApt_Count += 1
+                        End If
                     End If
-                End If
-            Loop
-            sr.Close()
+                Loop
+            End Using
         End If
 
 
@@ -1358,7 +1358,7 @@ Public Class SimConnect
                 Return "28 (DEFINITION_ERROR)"
             Case 29
                 Return "29 (DUPLICATE_ID)"
-            Case 31
+            Case 30
                 Return "30 (DATUM_ID)"
             Case 32
                 Return "32 (ALREADY_CREATED)"
@@ -1541,11 +1541,11 @@ Public Class SimConnect
             If Шаг_изменения < 0 Then
                 Шаг_изменения = -Шаг_изменения
                 For i = 1 To Шаг_изменения
-                    fsx_simconnect.TransmitClientEvent(0, SimConnect.Event_id.EVENT_COLLECTIVE_INCR, 0, SimConnect.Group_id.GROUP0, SIMCONNECT_EVENT_FLAG.GROUPID_IS_PRIORITY)
+                    If fsx_simconnect IsNot Nothing Then fsx_simconnect.TransmitClientEvent(0, SimConnect.Event_id.EVENT_COLLECTIVE_INCR, 0, SimConnect.Group_id.GROUP0, SIMCONNECT_EVENT_FLAG.GROUPID_IS_PRIORITY)
                 Next
             Else
                 For i = 1 To Шаг_изменения
-                    fsx_simconnect.TransmitClientEvent(0, SimConnect.Event_id.EVENT_COLLECTIVE_DECR, 0, SimConnect.Group_id.GROUP0, SIMCONNECT_EVENT_FLAG.GROUPID_IS_PRIORITY)
+                    If fsx_simconnect IsNot Nothing Then fsx_simconnect.TransmitClientEvent(0, SimConnect.Event_id.EVENT_COLLECTIVE_DECR, 0, SimConnect.Group_id.GROUP0, SIMCONNECT_EVENT_FLAG.GROUPID_IS_PRIORITY)
                 Next
             End If
             MainWindowInstance.ThrottleSlider.Value = CInt(s1.Collective_position)
@@ -1902,14 +1902,15 @@ Public Class SimConnect
         Waypoint_label_arr(Waypoint_label_count).Fontsize = 7
 
         Waypoint_label_arr(Waypoint_label_count).Content = Индекс & ". " & Waypoints(Индекс, 0)
-        ' The departure label adds the course from row 0 to row 1, and the destination label adds
-        ' the course of the last leg. Only these two labels respond to clicks.
-        If Waypoints(Индекс, 0) = departure_id Then
+        ' The departure label (row 0) adds the course from row 0 to row 1, and the destination
+        ' label (a later row) adds the course of the last leg. Only these two labels respond to
+        ' clicks; a round trip has the same code on both.
+        If Waypoints(Индекс, 0) = departure_id And Индекс = 0 Then
             Waypoint_label_arr(Waypoint_label_count).Content += "  " & CInt(Курс_на_точку(Waypoints(0, 1), Waypoints(0, 2), Waypoints(1, 1), Waypoints(1, 2))) & "°"
             Waypoint_label_arr(Waypoint_label_count).Cursor = Cursors.Hand
             Waypoint_label_arr(Waypoint_label_count).AddHandler(Label.MouseDownEvent, New MouseButtonEventHandler(AddressOf Обработчик_информация_об_аэропорте))
         End If
-        If Waypoints(Индекс, 0) = destination_id Then
+        If Waypoints(Индекс, 0) = destination_id And Индекс > 0 Then
             Waypoint_label_arr(Waypoint_label_count).Content += "  " & CInt(Курс_на_точку(Waypoints(Индекс - 1, 1), Waypoints(Индекс - 1, 2), Waypoints(Индекс, 1), Waypoints(Индекс, 2))) & "°"
             Waypoint_label_arr(Waypoint_label_count).Cursor = Cursors.Hand
             Waypoint_label_arr(Waypoint_label_count).AddHandler(Label.MouseDownEvent, New MouseButtonEventHandler(AddressOf Обработчик_информация_об_аэропорте))
@@ -2343,7 +2344,7 @@ Public Class SimConnect
     Public Function Угол_тупой(ByVal Точка1 As Integer, ByVal Точка2 As Integer) As Boolean
         Dim Курс_на_точку_1 As Integer = Курс_на_точку(s2.Latitude, s2.Longitude, Waypoints(Точка1, 1), Waypoints(Точка1, 2))
         Dim Угол_впереди As Integer = Math.Abs(CInt(Курс_на_точку(s2.Latitude, s2.Longitude, Waypoints(Точка2, 1), Waypoints(Точка2, 2))) - Курс_на_точку_1)
-        If Угол_впереди > 360 Then Угол_впереди = Угол_впереди - 360
+        If Угол_впереди > 180 Then Угол_впереди = 360 - Угол_впереди
         If Угол_впереди > 90 Then
             Return True
         Else
@@ -2485,6 +2486,7 @@ Public Class SimConnect
                 Loop
                 sr.Close()
             Catch ex As Exception
+                sr.Close()
                 Добавление_записи_в_лог("Exception ReadFlightplan step 4: " & ex.Message)
             End Try
 
@@ -2515,6 +2517,13 @@ Public Class SimConnect
                     If cruising_altitude > 5000 Then
                         cruising_altitude -= 3000
                     End If
+                End If
+                ' A cruise of 0 ft, from a route under about 6 nm or a plan with no altitude above
+                ' 0, leaves no profile to build: the previous one is cleared and nothing is drawn.
+                If cruising_altitude = 0 Then
+                    План_полета_нарисован = False
+                    Очищаем_экран_от_предыдущего_плана()
+                    Exit Sub
                 End If
 
                 '------------------------------------------------------------------------

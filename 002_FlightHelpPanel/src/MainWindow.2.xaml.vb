@@ -192,7 +192,7 @@ Partial Public Class MainWindow
         ' from cell name number 0.
         Runway_Count = 0
         Уникальность_ячейки = 0
-        Array.Clear(Runways, 0, 50) 'чистим сохраненную таблицу полос
+        Array.Clear(Runways, 0, Runways.Length) 'чистим сохраненную таблицу полос
 
         Dim Unparsed_Runway As String
         Dim File_Exists As Boolean
@@ -203,9 +203,8 @@ Partial Public Class MainWindow
             Dim sr As New StreamReader(CStr(файл_ARPT_DATA))
             Do While sr.Peek() <> -1
                 Unparsed_Runway = sr.ReadLine()
-                ' This is a prefix match, so any airport line whose code begins with the given
-                ' text starts a block.
-                If Unparsed_Runway.StartsWith("AP;" & ICAO) Then
+                ' Only the airport line whose code is exactly the given text starts a block.
+                If Unparsed_Runway.StartsWith("AP;" & ICAO & ";") Then
                     Term = True
                     apt_name = Trim(Unparsed_Runway.Split(";")(2))
                     ' The next line is read at once so that the first runway row is checked in

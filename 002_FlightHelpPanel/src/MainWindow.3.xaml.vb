@@ -63,7 +63,7 @@ Partial Public Class MainWindow
         ' "Plus" rather than "+" because "+" separates the keys of a combination.
         Select Case Название_клавиши
             Case "Divide"
-                Подготовленное_для_пользователя_название = " Num /"
+                Подготовленное_для_пользователя_название = "Num /"
             Case "Multiply"
                 Подготовленное_для_пользователя_название = "*"
             Case "Subtract"
@@ -164,7 +164,7 @@ Partial Public Class MainWindow
                 Подготовленное_для_Sim_название = "VK_MINUS"
             Case "Plus"
                 Подготовленное_для_Sim_название = ("VK_PLUS")
-            Case "Oem5"
+            Case "\"
                 Подготовленное_для_Sim_название = "VK_BACKSLASH"
             Case ","
                 Подготовленное_для_Sim_название = "VK_COMMA"
@@ -237,9 +237,10 @@ Partial Public Class MainWindow
 
     ''' <summary>
     ''' The first key released ends the new combination, so the shortcut is whatever was held down
-    ''' at that moment.
+    ''' at that moment. The releases of the other held keys find no new combination and change nothing.
     ''' </summary>
     Public Sub Обработчик_отпускания_клавиш_в_TextBox1(ByVal sender As Object, ByVal e As System.Windows.Input.KeyEventArgs)
+        If Новое_сочетание_клавиш = "" Then Exit Sub
         If (Отображение_сочетания_клавиш.Children.Count > 0) Then
             Отображение_сочетания_клавиш.Children.Clear()
         End If
@@ -313,20 +314,20 @@ Partial Public Class MainWindow
     End Sub
 
     Private Sub ТранспPKGBRK_click(ByVal sender As Object, ByVal e As System.Windows.Input.MouseButtonEventArgs) Handles ТранспPKGBRK.MouseDown
-        SimConnectInstance.Стояночный_тормоз()
+        If SimConnectInstance IsNot Nothing Then SimConnectInstance.Стояночный_тормоз()
         Exit Sub
     End Sub
     Private Sub ТранспLIGHT_click(ByVal sender As Object, ByVal e As System.Windows.Input.MouseButtonEventArgs) Handles ТранспLIGHT.MouseDown
-        SimConnectInstance.Посадочные_фары()
+        If SimConnectInstance IsNot Nothing Then SimConnectInstance.Посадочные_фары()
         Exit Sub
     End Sub
 
     Private Sub ТранспGEAR_click(ByVal sender As Object, ByVal e As System.Windows.Input.MouseButtonEventArgs) Handles ТранспGEAR.MouseDown
-        SimConnectInstance.Шасси()
+        If SimConnectInstance IsNot Nothing Then SimConnectInstance.Шасси()
         Exit Sub
     End Sub
     Private Sub ТранспSPDBRK_click(ByVal sender As Object, ByVal e As System.Windows.Input.MouseButtonEventArgs) Handles ТранспSPDBRK.MouseDown
-        SimConnectInstance.Спойлеры()
+        If SimConnectInstance IsNot Nothing Then SimConnectInstance.Спойлеры()
         Exit Sub
     End Sub
 End Class

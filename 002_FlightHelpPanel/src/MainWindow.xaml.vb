@@ -438,7 +438,7 @@ Partial Public Class MainWindow
         ICAOTextBox.Visibility = Visibility.Visible
         lblFIND.Visibility = Visibility.Visible
 
-        ICAOTextBox.Text = SimConnectInstance.NearestApt(0, 0)
+        If SimConnectInstance IsNot Nothing Then ICAOTextBox.Text = SimConnectInstance.NearestApt(0, 0)
         ICAOTextBox.Focus()
         ICAOTextBox.SelectAll()
     End Sub

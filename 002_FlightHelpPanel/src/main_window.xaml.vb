@@ -85,11 +85,11 @@ Partial Public Class MainWindow
         ICAOTextBox.Focus()
         ICAOTextBox.SelectAll()
         Таблица_полос.Children.Clear()  ' Очистили панель с изображениями полос
-        SimConnectInstance.Заполняем_массив_NearestApt_из_ARPT_RWY()
+        If SimConnectInstance IsNot Nothing Then SimConnectInstance.Заполняем_массив_NearestApt_из_ARPT_RWY()
     End Sub
 
     Private Sub cmdFindAptInfo(sender As Object, e As Input.MouseButtonEventArgs)
-        If ICAOTextBox.Text <> String.Empty Then
+        If ICAOTextBox.Text <> String.Empty And SimConnectInstance IsNot Nothing Then
             Читаем_ARPT_RWY(ICAOTextBox.Text.ToUpper())
             TextBlock_Destination.Visibility = Windows.Visibility.Visible
             ICAOTextBox.Visibility = Windows.Visibility.Collapsed
@@ -98,7 +98,7 @@ Partial Public Class MainWindow
     End Sub
 
     Private Sub cmdNewICAO(sender As Object, e As Input.KeyEventArgs) Handles ICAOTextBox.KeyDown
-        If e.Key = Input.Key.Enter Then
+        If e.Key = Input.Key.Enter And SimConnectInstance IsNot Nothing Then
             Читаем_ARPT_RWY(ICAOTextBox.Text.ToUpper())
             TextBlock_Destination.Visibility = Windows.Visibility.Visible  ' отображает найденный аэропорт
             ICAOTextBox.Visibility = Windows.Visibility.Collapsed
@@ -175,6 +175,8 @@ Partial Public Class MainWindow
             lblTCASred.Opacity = 0
             Анимация.From = lblTCAS.Opacity
             Анимация.To = 1
+            Анимация.AutoReverse = False
+            Анимация.RepeatBehavior = New RepeatBehavior(1)
             lblTCAS.BeginAnimation(OpacityProperty, Анимация)
             Анимация_уже_запущена = False
         End If

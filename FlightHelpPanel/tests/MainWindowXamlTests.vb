@@ -15,7 +15,7 @@ Public Class MainWindowXamlTests
         Do Until File.Exists(Path.Combine(Folder.FullName, "FlightHelpPanel.slnx"))
             Folder = Folder.Parent
         Loop
-        Return Path.Combine(Folder.FullName, "002_FlightHelpPanel", "src")
+        Return Path.Combine(Folder.FullName, "FlightHelpPanel", "src")
     End Function
 
     ''' <summary>

@@ -239,7 +239,7 @@ Public Class SimConnect
     ''' Used for both the climb and the descent slope.
     ''' </summary>
     Dim Угол_снижения As Double = 2.9       'Предполагаемый угол снижения в градусах. Используется для расчёта высоты снижения.
-    Dim A As Integer = 0
+    Dim Индекс_найденной_точки As Integer = 0
     Public Профиль_полета_нарисован As Boolean
     Dim Высота_холста As Double
     Public Waypoint_label_arr(100)
@@ -1403,7 +1403,7 @@ Public Class SimConnect
 
     End Sub
 
-    Private Sub Form1_FormClosed(sender As Object, e As System.Windows.Forms.FormClosedEventArgs) Handles Me.FormClosed
+    Private Sub SimConnect_FormClosed(sender As Object, e As System.Windows.Forms.FormClosedEventArgs) Handles Me.FormClosed
         closeConnection()
     End Sub
 
@@ -1443,7 +1443,7 @@ Public Class SimConnect
         End If
     End Sub
 
-    Private Sub Form1_Load(sender As Object, e As EventArgs) Handles MyBase.Load
+    Private Sub SimConnect_Load(sender As Object, e As EventArgs) Handles MyBase.Load
         SimConnectInstance = Me
     End Sub
 
@@ -1734,50 +1734,51 @@ Public Class SimConnect
         ' Climb distance in km is feet × 0.000305 km/ft ÷ tan(2.9°). 30000 ft gives about 180 km
         ' and 7000 ft about 42 km. The cap in Читаем_план_полета keeps it at no more than about
         ' 54% of the route, which the loop needs in order to stop. cruising_altitude must be above
-        ' 0 so that A ends at 1 or more and row A − 1 exists.
+        ' 0 so that Индекс_найденной_точки ends at 1 or more and the row before it exists.
         Dim Дистанция_от_набора_до_начала_крейсирования As Double = cruising_altitude * 0.000305 / Math.Tan(градусы_в_радианы(Угол_снижения))
-        A = 0
+        Индекс_найденной_точки = 0
         Dim L As Double
-        ' A stops at the first row whose distance from the start reaches the climb distance.
-        Do While Дистанция_от_набора_до_начала_крейсирования > Дистанция_от_начала_маршрута_до_точки(A)
-            A += 1
+        ' Stops at the first row whose distance from the start reaches the climb distance.
+        Do While Дистанция_от_набора_до_начала_крейсирования > Дистанция_от_начала_маршрута_до_точки(Индекс_найденной_точки)
+            Индекс_найденной_точки += 1
         Loop
-        L = Дистанция_от_начала_маршрута_до_точки(A)
-        ' Course from row A back toward A − 1, taken before the insertion moves row A to A + 1.
-        Dim Направление_отрезка As Double = Курс_на_точку(Waypoints(A, 1), Waypoints(A, 2), Waypoints(A - 1, 1), Waypoints(A - 1, 2))
+        L = Дистанция_от_начала_маршрута_до_точки(Индекс_найденной_точки)
+        ' Course from the found row back toward the row before it, taken before the insertion
+        ' moves the found row one down.
+        Dim Направление_отрезка As Double = Курс_на_точку(Waypoints(Индекс_найденной_точки, 1), Waypoints(Индекс_найденной_точки, 2), Waypoints(Индекс_найденной_точки - 1, 1), Waypoints(Индекс_найденной_точки - 1, 2))
 
-        'Вставим точку "TIMECRUIS" перед точкой А
-        Вставка_точки_в_план(A, "TIMECRUIS")
-        ' Briefly holds the offset back from the old row A, now A + 1. Both adjacent legs are
+        'Вставим точку "TIMECRUIS" перед найденной точкой
+        Вставка_точки_в_план(Индекс_найденной_точки, "TIMECRUIS")
+        ' Briefly holds the offset back from the found row, now one down. Both adjacent legs are
         ' recalculated two lines down.
-        Waypoints(A, 4) = L - Дистанция_от_набора_до_начала_крейсирования
+        Waypoints(Индекс_найденной_точки, 4) = L - Дистанция_от_набора_до_начала_крейсирования
         ' Latitude must be set first, because долготa2 takes the new latitude.
-        Waypoints(A, 1) = широтa2(Waypoints(A + 1, 1), Направление_отрезка, Waypoints(A, 4))
-        Waypoints(A, 2) = долготa2(Waypoints(A + 1, 2), Waypoints(A + 1, 1), Waypoints(A, 1), Направление_отрезка, Waypoints(A, 4))
-        Waypoints(A, 4) = Дистанция(Waypoints(A - 1, 1), Waypoints(A - 1, 2), Waypoints(A, 1), Waypoints(A, 2))
-        Waypoints(A + 1, 4) = Дистанция(Waypoints(A, 1), Waypoints(A, 2), Waypoints(A + 1, 1), Waypoints(A + 1, 2))
-        Индекс_точки_завешения_набора = A
+        Waypoints(Индекс_найденной_точки, 1) = широтa2(Waypoints(Индекс_найденной_точки + 1, 1), Направление_отрезка, Waypoints(Индекс_найденной_точки, 4))
+        Waypoints(Индекс_найденной_точки, 2) = долготa2(Waypoints(Индекс_найденной_точки + 1, 2), Waypoints(Индекс_найденной_точки + 1, 1), Waypoints(Индекс_найденной_точки, 1), Направление_отрезка, Waypoints(Индекс_найденной_точки, 4))
+        Waypoints(Индекс_найденной_точки, 4) = Дистанция(Waypoints(Индекс_найденной_точки - 1, 1), Waypoints(Индекс_найденной_точки - 1, 2), Waypoints(Индекс_найденной_точки, 1), Waypoints(Индекс_найденной_точки, 2))
+        Waypoints(Индекс_найденной_точки + 1, 4) = Дистанция(Waypoints(Индекс_найденной_точки, 1), Waypoints(Индекс_найденной_точки, 2), Waypoints(Индекс_найденной_точки + 1, 1), Waypoints(Индекс_найденной_точки + 1, 2))
+        Индекс_точки_завешения_набора = Индекс_найденной_точки
     End Sub
     Public Sub Коррекция_профиля_снижения()
         ' Same distance as the climb, measured back from the destination.
         Dim Дистанция_от_снижения_до_конца_полета As Double = cruising_altitude * 0.000305 / Math.Tan(градусы_в_радианы(Угол_снижения))
-        A = Waypoint_count
+        Индекс_найденной_точки = Waypoint_count
         Dim L As Double
-        Do While Дистанция_от_снижения_до_конца_полета > Дистанция_от_точки_до_конца_маршрута(A)
-            A -= 1
+        Do While Дистанция_от_снижения_до_конца_полета > Дистанция_от_точки_до_конца_маршрута(Индекс_найденной_точки)
+            Индекс_найденной_точки -= 1
         Loop
-        L = Дистанция_от_точки_до_конца_маршрута(A)
-        ' The new point goes L − D km forward from A, leaving exactly the descent distance to the
-        ' end.
-        Dim Направление_отрезка As Double = Курс_на_точку(Waypoints(A, 1), Waypoints(A, 2), Waypoints(A + 1, 1), Waypoints(A + 1, 2))
+        L = Дистанция_от_точки_до_конца_маршрута(Индекс_найденной_точки)
+        ' The new point goes L − D km forward from the found row, leaving exactly the descent
+        ' distance to the end.
+        Dim Направление_отрезка As Double = Курс_на_точку(Waypoints(Индекс_найденной_точки, 1), Waypoints(Индекс_найденной_точки, 2), Waypoints(Индекс_найденной_точки + 1, 1), Waypoints(Индекс_найденной_точки + 1, 2))
 
-        'Вставим точку "TIMEDSCNT" перед точкой А+1
-        Вставка_точки_в_план(A + 1, "TIMEDSCNT")
-        Waypoints(A + 1, 4) = L - Дистанция_от_снижения_до_конца_полета
-        Waypoints(A + 1, 1) = широтa2(Waypoints(A, 1), Направление_отрезка, Waypoints(A + 1, 4))
-        Waypoints(A + 1, 2) = долготa2(Waypoints(A, 2), Waypoints(A, 1), Waypoints(A + 1, 1), Направление_отрезка, Waypoints(A + 1, 4))
-        Waypoints(A + 2, 4) = Дистанция(Waypoints(A + 1, 1), Waypoints(A + 1, 2), Waypoints(A + 2, 1), Waypoints(A + 2, 2))
-        Индекс_точки_начала_снижения = A + 1
+        'Вставим точку "TIMEDSCNT" после найденной точки
+        Вставка_точки_в_план(Индекс_найденной_точки + 1, "TIMEDSCNT")
+        Waypoints(Индекс_найденной_точки + 1, 4) = L - Дистанция_от_снижения_до_конца_полета
+        Waypoints(Индекс_найденной_точки + 1, 1) = широтa2(Waypoints(Индекс_найденной_точки, 1), Направление_отрезка, Waypoints(Индекс_найденной_точки + 1, 4))
+        Waypoints(Индекс_найденной_точки + 1, 2) = долготa2(Waypoints(Индекс_найденной_точки, 2), Waypoints(Индекс_найденной_точки, 1), Waypoints(Индекс_найденной_точки + 1, 1), Направление_отрезка, Waypoints(Индекс_найденной_точки + 1, 4))
+        Waypoints(Индекс_найденной_точки + 2, 4) = Дистанция(Waypoints(Индекс_найденной_точки + 1, 1), Waypoints(Индекс_найденной_точки + 1, 2), Waypoints(Индекс_найденной_точки + 2, 1), Waypoints(Индекс_найденной_точки + 2, 2))
+        Индекс_точки_начала_снижения = Индекс_найденной_точки + 1
         ' Rows up to the top of descent get cruise. Rows before the top of climb get the slope
         ' instead: tan(2.9°) × km from start × 3280.84 ft/km, so 50 km gives about 8310 ft.
         For i = 0 To Индекс_точки_начала_снижения

@@ -61,7 +61,7 @@ Partial Public Class MainWindow
     End Sub
 #End Region
 
-#Region "CandyWheels"
+#Region "Колесо триммера"
 
     Private Sub TrimMouseWheel(sender As Object, e As MouseWheelEventArgs) Handles Вращение_колеса_вверх.MouseWheel, Вращение_колеса_вниз.MouseWheel
         If e.Delta > 0 Then
@@ -80,13 +80,13 @@ Partial Public Class MainWindow
         End If
     End Sub
 
-    Private Sub Whale_Roll_Up(sender As Object, e As RoutedEventArgs) Handles Вращение_колеса_вверх.Click
+    Private Sub Wheel_Roll_Up(sender As Object, e As RoutedEventArgs) Handles Вращение_колеса_вверх.Click
         If Val(lblTrim.Text) > -98 Then
             Колесо_триммера.RenderTransform = New TranslateTransform(0, Колесо_триммера.RenderTransform.Value.OffsetY - 2.1)
             If SimConnectInstance IsNot Nothing Then SimConnectInstance.SetTrimValue(5)
         End If
     End Sub
-    Private Sub Whale_Roll_Down(sender As Object, e As RoutedEventArgs) Handles Вращение_колеса_вниз.Click
+    Private Sub Wheel_Roll_Down(sender As Object, e As RoutedEventArgs) Handles Вращение_колеса_вниз.Click
         If Val(lblTrim.Text) <= 99 Then
             Колесо_триммера.RenderTransform = New TranslateTransform(0, Колесо_триммера.RenderTransform.Value.OffsetY + 2.1)
             If SimConnectInstance IsNot Nothing Then SimConnectInstance.SetTrimValue(-5)
@@ -195,8 +195,8 @@ Partial Public Class MainWindow
         Array.Clear(Runways, 0, Runways.Length) 'чистим сохраненную таблицу полос
 
         Dim Unparsed_Runway As String
-        Dim File_Exists As Boolean
-        Dim Term As Boolean = False
+        Dim Runway_found As Boolean
+        Dim In_airport_block As Boolean = False
         Dim apt_name As String
 
         If File.Exists(файл_ARPT_DATA) Then
@@ -205,7 +205,7 @@ Partial Public Class MainWindow
                 Unparsed_Runway = sr.ReadLine()
                 ' Only the airport line whose code is exactly the given text starts a block.
                 If Unparsed_Runway.StartsWith("AP;" & ICAO & ";") Then
-                    Term = True
+                    In_airport_block = True
                     apt_name = Trim(Unparsed_Runway.Split(";")(2))
                     ' The next line is read at once so that the first runway row is checked in
                     ' this same pass of the loop.
@@ -213,19 +213,19 @@ Partial Public Class MainWindow
                 End If
                 ' Runway rows are taken only while lines starting with "RW;" follow the airport
                 ' line without a break; the first other line ends the block.
-                If Term = True Then
+                If In_airport_block = True Then
                     If Unparsed_Runway.StartsWith("RW;") Then
-                        Dim WAR_rwids() = Unparsed_Runway.Split(";")
-                        Runways(Runway_Count, 0) = WAR_rwids(1) 'Runway_Name руснвей номер например 25 или 06 
+                        Dim Runway_fields() = Unparsed_Runway.Split(";")
+                        Runways(Runway_Count, 0) = Runway_fields(1) 'Runway_Name руснвей номер например 25 или 06 
                         ' Field 5 is divided by 100, so 11030 becomes 110.3; a value of 0 becomes
                         ' "0", which the table shows as an empty cell.
-                        Runways(Runway_Count, 1) = WAR_rwids(5) / 100 'Runway_ILS ильске
-                        Runways(Runway_Count, 2) = WAR_rwids(6) 'Runway_Course
+                        Runways(Runway_Count, 1) = Runway_fields(5) / 100 'Runway_ILS ильске
+                        Runways(Runway_Count, 2) = Runway_fields(6) 'Runway_Course
                         ' Field 8 is converted from feet to metres and rounded, so 10000 becomes
                         ' 3048.
-                        Runways(Runway_Count, 3) = CInt(WAR_rwids(8) * 0.3048) 'Runway_Lenght
-                        Runways(Runway_Count, 4) = SimConnectInstance.градусы_в_радианы(Val(WAR_rwids(2)))
-                        Runways(Runway_Count, 5) = SimConnectInstance.градусы_в_радианы(Val(WAR_rwids(3)))
+                        Runways(Runway_Count, 3) = CInt(Runway_fields(8) * 0.3048) 'Runway_Lenght
+                        Runways(Runway_Count, 4) = SimConnectInstance.градусы_в_радианы(Val(Runway_fields(2)))
+                        Runways(Runway_Count, 5) = SimConnectInstance.градусы_в_радианы(Val(Runway_fields(3)))
                         ' Values come back out of the String array and are converted implicitly,
                         ' so a course that is not numeric throws here.
                         Runways(Runway_Count, 6) = SimConnectInstance.широтa2(Runways(Runway_Count, 4), Обратный_курс(Runways(Runway_Count, 2)), 1)
@@ -236,11 +236,11 @@ Partial Public Class MainWindow
                         ' This is set only when a runway row is stored, so the table is drawn only
                         ' for an airport with at least one runway, not just because the file is
                         ' present.
-                        File_Exists = True
+                        Runway_found = True
                     Else
-                        Term = False
+                        In_airport_block = False
                     End If 'termination If startswith rw;
-                End If 'termination If Term = True then
+                End If 'termination If In_airport_block = True then
             Loop
             sr.Close()
         End If
@@ -267,72 +267,72 @@ Partial Public Class MainWindow
                     ТЕКУЩИЙ_КАНАТ += 1
                 End If
             Loop : Прочтённый_NDB.Close()
-            Dim B2(,) As String
+            Dim Кандидаты(,) As String
             ' There is room for five candidates per runway end; a sixth one within range throws.
-            ReDim B2(4, 4)
-            Dim NDB_OK As Integer
+            ReDim Кандидаты(4, 4)
+            Dim Количество_кандидатов As Integer
 
             For a = 0 To Runway_Count - 1
-                NDB_OK = 0
-                Array.Clear(B2, 0, 4)
+                Количество_кандидатов = 0
+                Array.Clear(Кандидаты, 0, 4)
                 For INDEX = 0 To ТЕКУЩИЙ_КАНАТ - 1
                     If SimConnectInstance.Дистанция(NDB(INDEX, 2), NDB(INDEX, 3), Runways(a, 6), Runways(a, 7)) <= 1.2 Then
-                        B2(NDB_OK, 0) = NDB(INDEX, 0)
-                        B2(NDB_OK, 1) = NDB(INDEX, 1)
-                        B2(NDB_OK, 2) = NDB(INDEX, 2)
-                        B2(NDB_OK, 3) = NDB(INDEX, 3)
-                        NDB_OK += 1
+                        Кандидаты(Количество_кандидатов, 0) = NDB(INDEX, 0)
+                        Кандидаты(Количество_кандидатов, 1) = NDB(INDEX, 1)
+                        Кандидаты(Количество_кандидатов, 2) = NDB(INDEX, 2)
+                        Кандидаты(Количество_кандидатов, 3) = NDB(INDEX, 3)
+                        Количество_кандидатов += 1
                     End If
                 Next
 
                 ' From several candidates, this keeps the one with the smallest distance to the
                 ' runway position, starting from a limit of 6.0. Because the test is <=, a tie
                 ' goes to the later candidate.
-                If NDB_OK > 1 Then
+                If Количество_кандидатов > 1 Then
                     Dim дистанция = 6.0
                     Dim найболее_далекая As Integer
-                    For BARRANCA = 0 To NDB_OK - 1
-                        If SimConnectInstance.Дистанция(B2(BARRANCA, 2), B2(BARRANCA, 3), Runways(a, 4), Runways(a, 5)) <= дистанция Then
-                            дистанция = SimConnectInstance.Дистанция(B2(BARRANCA, 2), B2(BARRANCA, 3), Runways(a, 4), Runways(a, 5))
-                            найболее_далекая = BARRANCA
+                    For Кандидат = 0 To Количество_кандидатов - 1
+                        If SimConnectInstance.Дистанция(Кандидаты(Кандидат, 2), Кандидаты(Кандидат, 3), Runways(a, 4), Runways(a, 5)) <= дистанция Then
+                            дистанция = SimConnectInstance.Дистанция(Кандидаты(Кандидат, 2), Кандидаты(Кандидат, 3), Runways(a, 4), Runways(a, 5))
+                            найболее_далекая = Кандидат
                         End If
                     Next
-                    Runways(a, 10) = B2(найболее_далекая, 1) & "    " & B2(найболее_далекая, 0)
+                    Runways(a, 10) = Кандидаты(найболее_далекая, 1) & "    " & Кандидаты(найболее_далекая, 0)
                 Else
                     ' With exactly one candidate, it is row 0; with none, row 0 is empty and so is the cell.
-                    Runways(a, 10) = B2(0, 1) & "    " & B2(0, 0)
+                    Runways(a, 10) = Кандидаты(0, 1) & "    " & Кандидаты(0, 0)
                 End If
             Next
 
-            NDB_OK = 0
+            Количество_кандидатов = 0
 
             ' This repeats the search for the second point, columns 8 and 9, and fills column 11.
             ' The choice between candidates is still measured to the runway position.
             For a = 0 To Runway_Count - 1
-                NDB_OK = 0
-                Array.Clear(B2, 0, 4)
+                Количество_кандидатов = 0
+                Array.Clear(Кандидаты, 0, 4)
                 For INDEX = 0 To ТЕКУЩИЙ_КАНАТ - 1
                     If SimConnectInstance.Дистанция(NDB(INDEX, 2), NDB(INDEX, 3), Runways(a, 8), Runways(a, 9)) <= 1.2 Then
-                        B2(NDB_OK, 0) = NDB(INDEX, 0)
-                        B2(NDB_OK, 1) = NDB(INDEX, 1)
-                        B2(NDB_OK, 2) = NDB(INDEX, 2)
-                        B2(NDB_OK, 3) = NDB(INDEX, 3)
-                        NDB_OK += 1
+                        Кандидаты(Количество_кандидатов, 0) = NDB(INDEX, 0)
+                        Кандидаты(Количество_кандидатов, 1) = NDB(INDEX, 1)
+                        Кандидаты(Количество_кандидатов, 2) = NDB(INDEX, 2)
+                        Кандидаты(Количество_кандидатов, 3) = NDB(INDEX, 3)
+                        Количество_кандидатов += 1
                     End If
                 Next
 
-                If NDB_OK > 1 Then
+                If Количество_кандидатов > 1 Then
                     Dim дистанция = 6.0
                     Dim найболее_далекая As Integer
-                    For BARRANCA = 0 To NDB_OK - 1
-                        If SimConnectInstance.Дистанция(B2(BARRANCA, 2), B2(BARRANCA, 3), Runways(a, 4), Runways(a, 5)) <= дистанция Then
-                            дистанция = SimConnectInstance.Дистанция(B2(BARRANCA, 2), B2(BARRANCA, 3), Runways(a, 4), Runways(a, 5))
-                            найболее_далекая = BARRANCA
+                    For Кандидат = 0 To Количество_кандидатов - 1
+                        If SimConnectInstance.Дистанция(Кандидаты(Кандидат, 2), Кандидаты(Кандидат, 3), Runways(a, 4), Runways(a, 5)) <= дистанция Then
+                            дистанция = SimConnectInstance.Дистанция(Кандидаты(Кандидат, 2), Кандидаты(Кандидат, 3), Runways(a, 4), Runways(a, 5))
+                            найболее_далекая = Кандидат
                         End If
                     Next
-                    Runways(a, 11) = B2(найболее_далекая, 1) & "    " & B2(найболее_далекая, 0)
+                    Runways(a, 11) = Кандидаты(найболее_далекая, 1) & "    " & Кандидаты(найболее_далекая, 0)
                 Else
-                    Runways(a, 11) = B2(0, 1) & "    " & B2(0, 0)
+                    Runways(a, 11) = Кандидаты(0, 1) & "    " & Кандидаты(0, 0)
                 End If
             Next
 
@@ -342,7 +342,7 @@ Partial Public Class MainWindow
         ' The destination is shown even when no airport data is found.
         TextBlock_Destination.Text = ICAO
 
-        If File_Exists = True Then
+        If Runway_found = True Then
 
             Ячейка(290, "Locality:  " & apt_name)
             Ячейка_шапки(25, "Rw")

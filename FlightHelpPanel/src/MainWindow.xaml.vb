@@ -135,8 +135,8 @@ Partial Public Class MainWindow
     Private Уже_спрашивали As Boolean
     Private Симулятор_запущен As Boolean
     Public Sub Проверка_запущен_ли_симулятор()
-        Dim area As Process() = Process.GetProcessesByName(IO.Path.GetFileNameWithoutExtension("FlightSimulator"))
-        If area.Length > 0 Then
+        Dim Процессы_симулятора As Process() = Process.GetProcessesByName(IO.Path.GetFileNameWithoutExtension("FlightSimulator"))
+        If Процессы_симулятора.Length > 0 Then
             ' Симулятор запущен
             SimConnectInstance = New SimConnect : SimConnectInstance.Show()
 
@@ -328,14 +328,14 @@ Partial Public Class MainWindow
     Private Что_нового_в_новой_версии As String
     Private Данные_о_новой_версии() As String
     Public Sub Проверка_новой_версии()
-        Dim FHP As New WebClient
+        Dim wc As New WebClient
 
-        FHP.Proxy = Nothing
-        FHP.Encoding = System.Text.Encoding.UTF8
+        wc.Proxy = Nothing
+        wc.Encoding = System.Text.Encoding.UTF8
 
         Dim ini_Path As String = "http://updates.flightpanel.example/work/FHP.ini"
         Try
-            Данные_о_новой_версии = FHP.DownloadString(ini_Path).Split(vbCrLf)
+            Данные_о_новой_версии = wc.DownloadString(ini_Path).Split(vbCrLf)
         Catch ex As Exception
 
         End Try

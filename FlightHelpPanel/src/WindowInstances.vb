@@ -1,6 +1,6 @@
 Imports Microsoft.FlightSimulator.SimConnect
 
-Module Module1
+Module WindowInstances
 
     ''' <summary>
     ''' Also Nothing until assigned.

@@ -256,7 +256,7 @@ Public Class MainWindow
 
     Public Sub Закрываем_FHP_если_открыто()
 
-        If Process.GetProcessesByName(System.IO.Path.GetFileNameWithoutExtension("FlightHelpPanel")).Length > 0 Then
+        If Process.GetProcessesByName("FlightHelpPanel").Length > 0 Then
             For Each runProcess As Process In Process.GetProcesses()
                 If runProcess.ProcessName = "FlightHelpPanel" Then
                     runProcess.Kill()
@@ -301,8 +301,7 @@ Public Class MainWindow
         Dim Ярлык_Рабочий_Стол = System.Environment.GetFolderPath(Environment.SpecialFolder.DesktopDirectory)
 
         ' Проверяем наличие пути создания ярлыка на рабочем столе и, если такового нет, то создаем его
-        If Not IO.Directory.Exists(Environment.GetFolderPath(Environment.SpecialFolder.Programs)) Then
-        Else
+        If IO.Directory.Exists(Environment.GetFolderPath(Environment.SpecialFolder.Programs)) Then
             IO.Directory.CreateDirectory(Пуск_программы)
             ' Создаем ярлык в папке "Программы" (она же в настройках Windows - "Все программы")
             Создание_ярлыка(Пуск_программы, "FlightHelpPanel", Путь_установки & "\" & "FlightHelpPanel.exe")
@@ -498,8 +497,7 @@ Public Class MainWindow
         For Each foundFile In IO.Directory.GetFiles(_path)
             'Если найденный файл равен Assembly.GetExecutingAssembly().Location то пропустить
             ' Assembly.GetExecutingAssembly().Location указывает на полный путь и имя исполнительного файла
-            If foundFile = Reflection.Assembly.GetExecutingAssembly().Location Then
-            Else
+            If foundFile <> Reflection.Assembly.GetExecutingAssembly().Location Then
                 Массив_путей(Количество_файлов) = foundFile
                 Количество_файлов += 1
             End If

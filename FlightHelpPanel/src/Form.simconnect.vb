@@ -296,18 +296,15 @@ Public Class SimConnect
     ''' order.
     ''' </summary>
     Public Sub Регистрация_переменной(ByVal Имя As String, ByVal Единицы_измерения As String)
-        Dim МойSIMCONNECT_DATATYPE As SIMCONNECT_DATATYPE = SIMCONNECT_DATATYPE.FLOAT64
-        fsx_simconnect.AddToDataDefinition(SimConnect.StructDefinitions.Struct_dataaircraft, Имя, Единицы_измерения, МойSIMCONNECT_DATATYPE, 0, Номер_переменной)
+        fsx_simconnect.AddToDataDefinition(SimConnect.StructDefinitions.Struct_dataaircraft, Имя, Единицы_измерения, SIMCONNECT_DATATYPE.FLOAT64, 0, Номер_переменной)
         Номер_переменной += 1
     End Sub
     Public Sub Регистрация_строковой_переменной_трафик(ByVal Имя As String)
-        Dim МойSIMCONNECT_DATATYPE As SIMCONNECT_DATATYPE = SIMCONNECT_DATATYPE.STRING256
-        fsx_simconnect.AddToDataDefinition(SimConnect.StructDefinitions.Struct_traffic, Имя, "", МойSIMCONNECT_DATATYPE, 0, Номер_переменной_трафик)
+        fsx_simconnect.AddToDataDefinition(SimConnect.StructDefinitions.Struct_traffic, Имя, "", SIMCONNECT_DATATYPE.STRING256, 0, Номер_переменной_трафик)
         Номер_переменной_трафик += 1
     End Sub
     Public Sub Регистрация_переменной_трафик(ByVal Имя As String, ByVal Единицы_измерения As String)
-        Dim МойSIMCONNECT_DATATYPE As SIMCONNECT_DATATYPE = SIMCONNECT_DATATYPE.FLOAT64
-        fsx_simconnect.AddToDataDefinition(SimConnect.StructDefinitions.Struct_traffic, Имя, Единицы_измерения, МойSIMCONNECT_DATATYPE, 0, Номер_переменной_трафик)
+        fsx_simconnect.AddToDataDefinition(SimConnect.StructDefinitions.Struct_traffic, Имя, Единицы_измерения, SIMCONNECT_DATATYPE.FLOAT64, 0, Номер_переменной_трафик)
         Номер_переменной_трафик += 1
     End Sub
     ''' <summary>
@@ -762,10 +759,10 @@ Public Class SimConnect
             Catch ex As Exception
             End Try
         End If
-        If ((MainWindowInstance.TCAS_monitor.Children.Count > 0)) Then
+        If MainWindowInstance.TCAS_monitor.Children.Count > 0 Then
             MainWindowInstance.TCAS_monitor.Children.Clear()
         End If
-        If ((MainWindowInstance.Подробно_о_трафике.Children.Count > 0)) Then
+        If MainWindowInstance.Подробно_о_трафике.Children.Count > 0 Then
             MainWindowInstance.Подробно_о_трафике.Children.Clear()
         End If
         Постоянная_разметка_на_мониторе_TCAS()
@@ -908,7 +905,7 @@ Public Class SimConnect
         '===============================================================
         Разделительная_линия()
         Заголовок("Dist: ")
-        Значение(Format(CDbl(Traffic(Индекс, 12) * 0.539957), "0.0") & " nm")
+        Значение(Format(Traffic(Индекс, 12) * 0.539957, "0.0") & " nm")
     End Sub
     Public Sub Заголовок(ByVal Текст As String)
         Dim Заголовок As New TextBlock
@@ -1258,7 +1255,6 @@ Public Class SimConnect
         Dim Часы As Integer = Int(Время_в_секундах / 3600)
         Dim Минуты As Double = Math.Floor((Время_в_секундах / 3600 - Часы) * 60)
         If Часы > 23 Then Часы = 0
-        Dim Секунды As Double = Время_в_секундах - (Часы * 3600) - (Минуты * 60)
         Return Format(Часы, "00") & ":" & Format(Минуты, "00")
 
     End Function
@@ -1668,13 +1664,12 @@ Public Class SimConnect
         'Удаляем точку из маршрута
         Dim Маршрут_с_удаленной_точкой(100, 5) As String
         For i = 0 To Waypoint_count
-            Dim z = i
-            If z < Индекс Then
+            If i < Индекс Then
                 Маршрут_с_удаленной_точкой(i, 0) = Waypoints(i, 0)
                 Маршрут_с_удаленной_точкой(i, 1) = Waypoints(i, 1)
                 Маршрут_с_удаленной_точкой(i, 2) = Waypoints(i, 2)
                 Маршрут_с_удаленной_точкой(i, 3) = Waypoints(i, 3)
-            ElseIf z < Waypoint_count Then
+            ElseIf i < Waypoint_count Then
                 Маршрут_с_удаленной_точкой(i, 0) = Waypoints(i + 1, 0)
                 Маршрут_с_удаленной_точкой(i, 1) = Waypoints(i + 1, 1)
                 Маршрут_с_удаленной_точкой(i, 2) = Waypoints(i + 1, 2)
@@ -1701,14 +1696,13 @@ Public Class SimConnect
         'Вставляем точку в маршрут перед индексом "Индекс"
         Dim Маршрут_со_вставленной_точкой(100, 5) As String
         For i = 0 To Waypoint_count + 1
-            Dim z = i
-            If z < Индекс Then
+            If i < Индекс Then
                 Маршрут_со_вставленной_точкой(i, 0) = Waypoints(i, 0)
                 Маршрут_со_вставленной_точкой(i, 1) = Waypoints(i, 1)
                 Маршрут_со_вставленной_точкой(i, 2) = Waypoints(i, 2)
                 Маршрут_со_вставленной_точкой(i, 3) = Waypoints(i, 3)
                 Маршрут_со_вставленной_точкой(i, 4) = Waypoints(i, 4)
-            ElseIf z = Индекс Then
+            ElseIf i = Индекс Then
                 Маршрут_со_вставленной_точкой(i, 0) = Имя
                 Маршрут_со_вставленной_точкой(i, 1) = Waypoints(i, 1)
                 Маршрут_со_вставленной_точкой(i, 2) = Waypoints(i, 2)
@@ -2174,8 +2168,7 @@ Public Class SimConnect
 
     End Function
     Public Function Десятичный_разделитель() As String
-        Dim Символ_разделителя = Mid(CStr(0.5), 1, 1)
-        Return Символ_разделителя
+        Return Mid(CStr(0.5), 1, 1)
     End Function
     ''' <summary>
     ''' Takes out existing TIMECRUIS and TIMEDSCNT rows so a recalculation does not add a second

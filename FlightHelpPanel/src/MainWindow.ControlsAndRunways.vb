@@ -200,7 +200,7 @@ Partial Public Class MainWindow
         Dim apt_name As String
 
         If File.Exists(файл_ARPT_DATA) Then
-            Dim sr As New StreamReader(CStr(файл_ARPT_DATA))
+            Dim sr As New StreamReader(файл_ARPT_DATA)
             Do While sr.Peek() <> -1
                 Unparsed_Runway = sr.ReadLine()
                 ' Only the airport line whose code is exactly the given text starts a block.

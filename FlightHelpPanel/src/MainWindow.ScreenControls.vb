@@ -66,8 +66,7 @@ Partial Public Class MainWindow
         Else
             'Из строчки на кнопке найти где числа а где символы, разделительный символ "_"
             Dim Имя_как_массив() As String = На_кого_нажали.Name.Split("_")
-            Dim Rad As String = Имя_как_массив(0)
-            SimConnectInstance.SetADF(Rad, Частота)
+            SimConnectInstance.SetADF(Имя_как_массив(0), Частота)
         End If
 
     End Sub
@@ -137,13 +136,9 @@ Partial Public Class MainWindow
         ' Stopping, clearing all three counters and zeroing the hands together returns the timer
         ' to its initial state.
         SimConnectInstance.Timer_On = False
-        Dim r As New Thickness
-        r.Top = 2
         lblTimeStart.Content = "START"
         lblTimeStart.Style = FindResource("Кнопки_таймера")
-        r.Left = 4
-        ' Only the top (2) and left (4) padding are set. Right and bottom are 0.
-        lblTimeStart.Padding = r
+        lblTimeStart.Padding = New Thickness(4, 2, 0, 0)
         SimConnectInstance.Начало_отсчета_таймера = 0
         SimConnectInstance.Прошедшее_время_полета = 0
         SimConnectInstance.Прошедшее_время_полета_до_остановки = 0

@@ -163,7 +163,7 @@ Partial Public Class MainWindow
             Case "Minus"
                 Подготовленное_для_Sim_название = "VK_MINUS"
             Case "Plus"
-                Подготовленное_для_Sim_название = ("VK_PLUS")
+                Подготовленное_для_Sim_название = "VK_PLUS"
             Case "\"
                 Подготовленное_для_Sim_название = "VK_BACKSLASH"
             Case ","
@@ -315,19 +315,15 @@ Partial Public Class MainWindow
 
     Private Sub ТранспPKGBRK_click(ByVal sender As Object, ByVal e As System.Windows.Input.MouseButtonEventArgs) Handles ТранспPKGBRK.MouseDown
         If SimConnectInstance IsNot Nothing Then SimConnectInstance.Стояночный_тормоз()
-        Exit Sub
     End Sub
     Private Sub ТранспLIGHT_click(ByVal sender As Object, ByVal e As System.Windows.Input.MouseButtonEventArgs) Handles ТранспLIGHT.MouseDown
         If SimConnectInstance IsNot Nothing Then SimConnectInstance.Посадочные_фары()
-        Exit Sub
     End Sub
 
     Private Sub ТранспGEAR_click(ByVal sender As Object, ByVal e As System.Windows.Input.MouseButtonEventArgs) Handles ТранспGEAR.MouseDown
         If SimConnectInstance IsNot Nothing Then SimConnectInstance.Шасси()
-        Exit Sub
     End Sub
     Private Sub ТранспSPDBRK_click(ByVal sender As Object, ByVal e As System.Windows.Input.MouseButtonEventArgs) Handles ТранспSPDBRK.MouseDown
         If SimConnectInstance IsNot Nothing Then SimConnectInstance.Спойлеры()
-        Exit Sub
     End Sub
 End Class

@@ -135,7 +135,7 @@ Partial Public Class MainWindow
     Private Уже_спрашивали As Boolean
     Private Симулятор_запущен As Boolean
     Public Sub Проверка_запущен_ли_симулятор()
-        Dim Процессы_симулятора As Process() = Process.GetProcessesByName(IO.Path.GetFileNameWithoutExtension("FlightSimulator"))
+        Dim Процессы_симулятора As Process() = Process.GetProcessesByName("FlightSimulator")
         If Процессы_симулятора.Length > 0 Then
             ' Симулятор запущен
             SimConnectInstance = New SimConnect : SimConnectInstance.Show()
